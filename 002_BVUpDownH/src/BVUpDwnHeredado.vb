@@ -86,7 +86,7 @@ Partial Public Class BVUpDwnHeredado
                 Else
                     intValue = Value
                 End If
-                Me.Text = objStrMath.Multiplos(Value, 5, BraleBex.BraleBex.TypeOfDecimales.Significativos)
+                Me.Text = objStrMath.Multiplos(intValue, 5, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas)
                 BlnRunning = False
             End If
         End Set
@@ -109,7 +109,7 @@ Partial Public Class BVUpDwnHeredado
     ''' </summary>
     Public Property MinValToSignChange() As String
         Get
-            Return objStrMath.Multiplos(Min2SignChange, 4, BraleBex.BraleBex.TypeOfDecimales.Significativos)
+            Return objStrMath.Multiplos(Min2SignChange, 4, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas)
         End Get
         Set(ByVal Value As String)
             valTmp = objStrMath.DecodeMultiplos(Value)
@@ -132,7 +132,7 @@ Partial Public Class BVUpDwnHeredado
     ''' </summary>
     Public Property Minimum() As String
         Get
-            Return objStrMath.Multiplos(Min, 2, BraleBex.BraleBex.TypeOfDecimales.Significativos)
+            Return objStrMath.Multiplos(Min, 2, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas)
         End Get
         Set(ByVal Value As String)
             valTmp = objStrMath.DecodeMultiplos(Value)
@@ -158,7 +158,7 @@ Partial Public Class BVUpDwnHeredado
     ''' </summary>
     Public Property Maximum() As String
         Get
-            Return objStrMath.Multiplos(Max, 2, BraleBex.BraleBex.TypeOfDecimales.Significativos)
+            Return objStrMath.Multiplos(Max, 2, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas)
         End Get
         Set(ByVal Value As String)
             valTmp = objStrMath.DecodeMultiplos(Value)
@@ -167,7 +167,7 @@ Partial Public Class BVUpDwnHeredado
                 SendMessage()
             Else
                 If valTmp <= Min Then
-                    Min = valTmp - Me.Increment
+                    Min = valTmp - IntIncrement
                 End If
                 Max = valTmp
             End If
@@ -176,7 +176,7 @@ Partial Public Class BVUpDwnHeredado
 
     Public Property Increment() As String
         Get
-            Return objStrMath.Multiplos(IntIncrement, 2, BraleBex.BraleBex.TypeOfDecimales.Significativos)
+            Return objStrMath.Multiplos(IntIncrement, 2, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas)
         End Get
         Set(ByVal Value As String)
             valTmp = objStrMath.DecodeMultiplos(Value)
