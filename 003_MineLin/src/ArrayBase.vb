@@ -70,9 +70,10 @@ Public Sub New()
 End Sub
 End Class
 
-Public Class VariableCompleja
+Public Class Parameters
 Inherits StrVariable
 Protected intValue As Complex
+Public Name As String
 
 Public Property Value() As Complex
     Get
@@ -91,8 +92,10 @@ End Class
 
 Public Class BVSystemColors
 Protected BVColor() As System.Drawing.Color
+Protected ColorNames() As String
 
 Public Sub New(ByVal SisColor As BVSisColorType)
+ColorNames = System.Enum.GetNames(New Type() {GetType(BV2DColors), GetType(BV3DColors), GetType(BVSisColors)}(SisColor))
 If SisColor = BVSisColorType.S2D Then
 ' GetValues gives n values and upper bound n-1, so the array holds one slot per enum
 ' value. If SisColor matches none of the three types, the array stays Nothing.
@@ -155,6 +158,31 @@ Set(ByVal Value As Integer)
 BVColor(Index) = Color.FromArgb(Value)
 End Set
 End Property
+
+''' <summary>
+''' Fills every colour of the table with the defaults of a mode: CScreen draws light on black,
+''' CPrinter dark on white and CUser light on navy.
+''' </summary>
+Public Sub SetDefaultColors(ByVal Mode As GraphColorMode)
+Dim Func()() As Color = {New Color() {Color.Lime, Color.Yellow, Color.Cyan, Color.Magenta, Color.Orange, Color.Red, Color.DeepSkyBlue, Color.White, Color.Pink, Color.GreenYellow}, _
+New Color() {Color.Blue, Color.Red, Color.Green, Color.Black, Color.DarkOrange, Color.Purple, Color.Teal, Color.Brown, Color.DarkGoldenrod, Color.Navy}, _
+New Color() {Color.Gold, Color.Orange, Color.Aquamarine, Color.HotPink, Color.White, Color.LightGreen, Color.Salmon, Color.Khaki, Color.Violet, Color.SkyBlue}}
+' Per mode: background, axis and frame, sub-axis, labels and values, stats, function name.
+Dim Fixed()() As Color = {New Color() {Color.Black, Color.White, Color.Gray, Color.LightGray, Color.Yellow, Color.White}, _
+New Color() {Color.White, Color.Black, Color.Silver, Color.Black, Color.DimGray, Color.Black}, _
+New Color() {Color.Navy, Color.LightCyan, Color.SteelBlue, Color.LightCyan, Color.Gold, Color.White}}
+For i As Integer = 0 To UBound(BVColor)
+Select Case ColorNames(i)
+Case "CImageBack" : BVColor(i) = Fixed(Mode)(0)
+Case "CAxis", "CFrame" : BVColor(i) = Fixed(Mode)(1)
+Case "CSubAxis" : BVColor(i) = Fixed(Mode)(2)
+Case "CStats" : BVColor(i) = Fixed(Mode)(4)
+Case "CFunctionName" : BVColor(i) = Fixed(Mode)(5)
+Case "CMainAxisLabels", "CMainAxisValue", "CSubAxisValue" : BVColor(i) = Fixed(Mode)(3)
+Case Else : BVColor(i) = Func(Mode)(CInt(ColorNames(i).Substring(5)))
+End Select
+Next
+End Sub
 End Class
 
 '#####################
@@ -687,7 +715,7 @@ Return POriginOrdinate
 End Get
 End Property
 
-ReadOnly Overridable Property GetDY() As Single
+ReadOnly Overridable Property GetDY() As Single Implements IBVScaleReadOnly.GetDY
 Get
 Return GetMax - GetMin
 End Get

@@ -46,6 +46,8 @@ Public MustInherit Class BVFrameCalcBase
 #Region "Metodos Mustoverrided"
     Public MustOverride Property AxisType() As EAxisType Implements IFrameAxis.AxisType
     Public MustOverride Sub Draw() Implements IFrameAxis.Draw
+    Public MustOverride Property FrameRectangle() As Rectangle Implements IFrameAxis.FrameRectangle
+    Public MustOverride Property DrawingRectangle() As Rectangle Implements IFrameAxis.DrawingRectangle
     Protected MustOverride Sub CalcValuesFromExternal(ByVal MinTmp As Single, ByVal MaxTmp As Single)
 #End Region
 

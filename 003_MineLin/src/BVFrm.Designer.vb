@@ -262,7 +262,7 @@ Partial Class BVFrm
         Me.BvUpDwnYScale.MinValToSignChange = "1p"
         Me.BvUpDwnYScale.Name = "BvUpDwnYScale"
         Me.BvUpDwnYScale.Size = New System.Drawing.Size(104, 20)
-        Me.BvUpDwnYScale.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.IFreeStep
+        Me.BvUpDwnYScale.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.Linear
         Me.BvUpDwnYScale.TabIndex = 48
         Me.BvUpDwnYScale.Text = "5"
         Me.BvUpDwnYScale.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
@@ -277,7 +277,7 @@ Partial Class BVFrm
         Me.BvUpDwnGralScale.MinValToSignChange = "1p"
         Me.BvUpDwnGralScale.Name = "BvUpDwnGralScale"
         Me.BvUpDwnGralScale.Size = New System.Drawing.Size(96, 20)
-        Me.BvUpDwnGralScale.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.IFreeStep
+        Me.BvUpDwnGralScale.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.Linear
         Me.BvUpDwnGralScale.TabIndex = 47
         Me.BvUpDwnGralScale.Text = "5"
         Me.BvUpDwnGralScale.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
@@ -292,7 +292,7 @@ Partial Class BVFrm
         Me.BvUpDwnYEnd.MinValToSignChange = "100m"
         Me.BvUpDwnYEnd.Name = "BvUpDwnYEnd"
         Me.BvUpDwnYEnd.Size = New System.Drawing.Size(72, 20)
-        Me.BvUpDwnYEnd.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.I125Step
+        Me.BvUpDwnYEnd.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.Exponential
         Me.BvUpDwnYEnd.TabIndex = 46
         Me.BvUpDwnYEnd.Text = "10"
         Me.BvUpDwnYEnd.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
@@ -307,7 +307,7 @@ Partial Class BVFrm
         Me.BvUpDwnXEnd.MinValToSignChange = "100m"
         Me.BvUpDwnXEnd.Name = "BvUpDwnXEnd"
         Me.BvUpDwnXEnd.Size = New System.Drawing.Size(72, 20)
-        Me.BvUpDwnXEnd.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.I125Step
+        Me.BvUpDwnXEnd.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.Exponential
         Me.BvUpDwnXEnd.TabIndex = 45
         Me.BvUpDwnXEnd.Text = "10"
         Me.BvUpDwnXEnd.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
@@ -322,7 +322,7 @@ Partial Class BVFrm
         Me.BvUpDwnYStart.MinValToSignChange = "100m"
         Me.BvUpDwnYStart.Name = "BvUpDwnYStart"
         Me.BvUpDwnYStart.Size = New System.Drawing.Size(72, 20)
-        Me.BvUpDwnYStart.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.I125Step
+        Me.BvUpDwnYStart.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.Exponential
         Me.BvUpDwnYStart.TabIndex = 44
         Me.BvUpDwnYStart.Text = "-10"
         Me.BvUpDwnYStart.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
@@ -337,7 +337,7 @@ Partial Class BVFrm
         Me.BvUpDwnNPoints.MinValToSignChange = "100m"
         Me.BvUpDwnNPoints.Name = "BvUpDwnNPoints"
         Me.BvUpDwnNPoints.Size = New System.Drawing.Size(88, 20)
-        Me.BvUpDwnNPoints.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.IFreeStep
+        Me.BvUpDwnNPoints.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.Linear
         Me.BvUpDwnNPoints.TabIndex = 43
         Me.BvUpDwnNPoints.Text = "50"
         Me.BvUpDwnNPoints.TextAlign = System.Windows.Forms.HorizontalAlignment.Center
@@ -352,7 +352,7 @@ Partial Class BVFrm
         Me.BvUpDwnXStart.MinValToSignChange = "100m"
         Me.BvUpDwnXStart.Name = "BvUpDwnXStart"
         Me.BvUpDwnXStart.Size = New System.Drawing.Size(72, 20)
-        Me.BvUpDwnXStart.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.I125Step
+        Me.BvUpDwnXStart.StepType = BVUpDownH.BVUpDwnHeredado.TypeOfIncrement.Exponential
         Me.BvUpDwnXStart.TabIndex = 41
         Me.BvUpDwnXStart.Text = "-10"
         Me.BvUpDwnXStart.TextAlign = System.Windows.Forms.HorizontalAlignment.Center

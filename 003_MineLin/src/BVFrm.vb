@@ -435,7 +435,7 @@ Public Class BVFrm
                 ' back to the visor or storage.
                 BvUpDwnGralScale.Value = objVisor3D.ScaleGral
                 BvUpDwnYScale.Value = objVisor3D.ScaleY
-                BvUpDwnNPoints.Value = objStorage3D.Item(True)
+                BvUpDwnNPoints.Value = objStorage3D(True)
                 CboString2Parse.Text = objStorage3D.StrToParse
                 ChkXYProportional.Checked = objVisor3D.PlaneXYIsProportional
                 ChkAutoScale.Checked = objVisor3D.AutoScale

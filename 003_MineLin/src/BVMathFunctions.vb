@@ -20,6 +20,11 @@ Public Class BVMathFunctions    'Math Error
     ''' </summary>
     Public Const intOverflow = 1.0E+30
     ''' <summary>
+    ''' Added to Single.MaxValue (and taken from Single.MinValue) it gives the bound at
+    ''' intOverflow, so a scale limit that holds the overflow marker is skipped.
+    ''' </summary>
+    Public Const OverFlowRange As Double = intOverflow - Single.MaxValue
+    ''' <summary>
     ''' ComplexLn treats both parts below this magnitude as zero.
     ''' </summary>
     Public Const intInfinitecimal = 1.0E-30

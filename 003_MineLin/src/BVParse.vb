@@ -158,7 +158,7 @@ Public Class BVParse
             Return OpResult
         End Get
     End Property
-    Public ReadOnly Property CalcResult() As TypeOfParseError
+    Public ReadOnly Property CalcResult() As TypeOfCalcError
         Get
             Return OpCalcResult
         End Get

@@ -41,7 +41,7 @@ Partial Public MustInherit Class Frame2DBase
     Protected intIsSimetrical As Boolean
 
     Protected intArrGraphs As BVHashTable
-    Protected Graph2D As GraphOfVisor2D
+    Protected intCurrentGraph As GraphOfVisor2D
     Protected intUsedScaleR As BVScale
     Protected intUsedScaleI As BVScale
 
@@ -83,6 +83,11 @@ Partial Public MustInherit Class Frame2DBase
     Public MustOverride Function GetPreviewImage(ByVal Id As Integer) As System.Drawing.Image Implements IGetBitmap.GetPreviewImage
     Public MustOverride Function GetPreviewImage(ByVal ImageSize As System.Drawing.Size) As System.Drawing.Image Implements IGetBitmap.GetPreviewImage
     Public Event SendMessage(ByVal sender As Object, ByVal S As String) Implements IisComunicable.SendMessage
+    Public MustOverride Property FrameRectangle() As Rectangle Implements IFrameArea.FrameRectangle
+    Public MustOverride Property DrawingRectangle() As Rectangle Implements IFrameArea.DrawingRectangle
+    Public MustOverride Property AutoScale() As Boolean Implements IAutoScalable.AutoScale
+    Public MustOverride Property Scale() As Single Implements IScalable.Scale
+    Public MustOverride Property OrdOrigin() As Single Implements IScalable.OrdOrigin
 
 #Region "Properties..."
 
@@ -118,13 +123,13 @@ Partial Public MustInherit Class Frame2DBase
         End Get
         Set(ByVal Value As BVSystemColors)
             BVArrayColor = Value
-            drawBrush.Color = BVArrayColor.Color(BV2DColors.CAxis)
-            PenValue.Color = BVArrayColor.Color(BV2DColors.CFunc0)
-            PenAxis.Color = BVArrayColor.Color(BV2DColors.CAxis)
+            drawBrush.Color = BVArrayColor(BV2DColors.CAxis)
+            PenValue.Color = BVArrayColor(BV2DColors.CFunc0)
+            PenAxis.Color = BVArrayColor(BV2DColors.CAxis)
         End Set
     End Property
 
-    Public Property UsedFont() As Font
+    Public Property UsedFont() As Font Implements IGraphics.UsedFont
         Get
             UsedFont = drawFont
         End Get
@@ -136,7 +141,7 @@ Partial Public MustInherit Class Frame2DBase
         End Set
     End Property
 
-    Public Property UsedGraph() As Graphics
+    Public Property UsedGraph() As Graphics Implements IGraphics.UsedGraph
         Get
             UsedGraph = intGraph
         End Get
@@ -149,7 +154,7 @@ Partial Public MustInherit Class Frame2DBase
         End Set
     End Property
 
-    Public Property UsedPen() As Pen
+    Public Property UsedPen() As Pen Implements IGraphics.UsedPen
         Get
             UsedPen = PenValue
         End Get
@@ -161,13 +166,13 @@ Partial Public MustInherit Class Frame2DBase
         End Set
     End Property
 
-    Public ReadOnly Property UsedScaleR() As BVScale
+    Public ReadOnly Property UsedScaleR() As BVScale Implements IFrameScale.UsedScaleR
         Get
             UsedScaleR = intUsedScaleR
         End Get
     End Property
 
-    Public ReadOnly Property UsedScaleI() As BVScale
+    Public ReadOnly Property UsedScaleI() As BVScale Implements IFrameScale.UsedScaleI
         Get
             UsedScaleI = intUsedScaleI
         End Get
@@ -218,10 +223,10 @@ Partial Public MustInherit Class Frame2DBase
             ' whatever defaults it sets.
             Me.SetDefaultColors()
 
-            PenAxis = New Pen(Me.BVArrayColor.Color(BV2DColors.CAxis))
-            PenValue = New Pen(Me.BVArrayColor.Color(BV2DColors.CFunc0))
+            PenAxis = New Pen(Me.BVArrayColor(BV2DColors.CAxis))
+            PenValue = New Pen(Me.BVArrayColor(BV2DColors.CFunc0))
             drawFont = New Font("Arial", 10)
-            drawBrush = New SolidBrush(Me.BVArrayColor.Color(BV2DColors.CAxis))
+            drawBrush = New SolidBrush(Me.BVArrayColor(BV2DColors.CAxis))
 
             ' GUtil draws with the current value pen and Graphics. Later changes through
             ' UsedPen or UsedGraph only change the fields on this class.

@@ -16,32 +16,32 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
 
 #Region " Properties - Propiedades "
 
-    ReadOnly Property FrameCalcX() As IFrameAxisXY
+    ReadOnly Property FrameCalcX() As IFrameAxisXY Implements IFrameXY.FrameCalcX
         Get
             Return Me.intFrameCalcX
         End Get
     End Property
 
-    ReadOnly Property FrameCalcY() As IFrameAxisXY
+    ReadOnly Property FrameCalcY() As IFrameAxisXY Implements IFrameXY.FrameCalcY
         Get
             Return Me.intFrameCalcY
         End Get
     End Property
 
 
-    ReadOnly Property UsedScaleX() As BVScaleDiscrete
+    ReadOnly Property UsedScaleX() As BVScaleDiscrete Implements IFrameXY.UsedScaleX
         Get
             Return Me.intUsedScaleX
         End Get
     End Property
 
-    ReadOnly Property UsedScaleY() As BVScale
+    ReadOnly Property UsedScaleY() As BVScale Implements IFrameXY.UsedScaleY
         Get
             Return Me.intUsedScaleY
         End Get
     End Property
 
-    Property XAxisType() As EAxisType
+    Property XAxisType() As EAxisType Implements IFrameXY.XAxisType
         Get
             Return Me.intFrameCalcX.AxisType
         End Get
@@ -54,7 +54,7 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
         End Set
     End Property
 
-    Property YAxisType() As EAxisType
+    Property YAxisType() As EAxisType Implements IFrameXY.YAxisType
         Get
             Return Me.intFrameCalcY.AxisType
         End Get
@@ -381,9 +381,9 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
     ''' </summary>
     Public Function CreateGraph(ByVal ScaleX As BVScaleDiscrete, ByVal ScaleY As BVScale) As Integer
         Me.intCurrentGraph = New GraphOfVisor2D(0, PenValue, SubGraphType.TReal)
-        Me.intCurrentGraph.ScaleX() = ScaleX
-        Me.intCurrentGraph.ScaleY() = ScaleY
-        Me.intCurrentGraph.ScaleUsage() = GraphOfVisor2D.EGraphCreation.ExternalScale
+        Me.intCurrentGraph.ScaleX = ScaleX
+        Me.intCurrentGraph.ScaleY = ScaleY
+        Me.intCurrentGraph.ScaleUsage = GraphOfVisor2D.EGraphCreation.ExternalScale
         Me.intUsedScaleX = ScaleX
         Me.intUsedScaleY = ScaleY
         Me.intUsedScaleR = Me.intUsedScaleY
@@ -403,9 +403,9 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
 
     Protected Sub intCreateGraph()
         Me.intCurrentGraph = New GraphOfVisor2D(0, PenValue, SubGraphType.TReal)
-        Me.intCurrentGraph.ScaleX() = Me.intUsedScaleX
-        Me.intCurrentGraph.ScaleY() = Me.intUsedScaleY
-        Me.intCurrentGraph.ScaleUsage() = GraphOfVisor2D.EGraphCreation.InternalScale
+        Me.intCurrentGraph.ScaleX = Me.intUsedScaleX
+        Me.intCurrentGraph.ScaleY = Me.intUsedScaleY
+        Me.intCurrentGraph.ScaleUsage = GraphOfVisor2D.EGraphCreation.InternalScale
     End Sub
 
     Protected Sub intCreateGraph(ByVal TypeofGraph As Integer)

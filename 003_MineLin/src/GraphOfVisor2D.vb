@@ -1,4 +1,3 @@
-Imports MineLin.IisComunicable
 
 ''' <summary>
 ''' Holds real lines in ArrayLines and imaginary lines in ArrayLinesI. With InternalScale it widens
@@ -8,7 +7,7 @@ Public Class GraphOfVisor2D
     Implements IIdentificable
     Implements IGraphOfVisor2D
     'Evento de comunicación
-    Public Event SendMessage As IisComunicable.SendMessageEventHandler
+    Public Event SendMessage As IisComunicable.SendMessageEventHandler Implements IisComunicable.SendMessage
     Protected Shared gralId As Integer
     Protected intId As Integer
     ''' <summary>

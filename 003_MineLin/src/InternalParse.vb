@@ -30,6 +30,22 @@ Public Enum AddParamResult
     NoAvailable
 End Enum
 
+''' <summary>
+''' What BVParse's events carry: the parse and calc results at the time of the change and, for
+''' a parameter change, what happened to the parameter.
+''' </summary>
+Public Class ParseEventArgs
+    Inherits EventArgs
+    Public ReadOnly ParseResult As TypeOfParseError
+    Public ReadOnly CalcResult As TypeOfCalcError
+    Public paramChangedResult As AddParamResult
+
+    Public Sub New(ByVal ParseResult As TypeOfParseError, ByVal CalcResult As TypeOfCalcError)
+        Me.ParseResult = ParseResult
+        Me.CalcResult = CalcResult
+    End Sub
+End Class
+
 Public Enum TypeOfVar
     pNone
     pVariableCplx

@@ -190,6 +190,58 @@ Public Interface IisComunicable
     Event SendMessage(ByVal sender As Object, ByVal S As String)
 End Interface
 
+Public Interface IIdentificable
+    ReadOnly Property Id() As Integer
+    ReadOnly Property Count() As Integer
+End Interface
+
+Public Interface IGraphics
+    Property UsedFont() As Font
+    Property UsedGraph() As Graphics
+    Property UsedPen() As Pen
+End Interface
+
+Public Interface IFrameArea
+    Property FrameRectangle() As Rectangle
+    Property DrawingRectangle() As Rectangle
+End Interface
+
+Public Interface IAutoScalable
+    Property AutoScale() As Boolean
+End Interface
+
+Public Interface IScalable
+    Property Scale() As Single
+    Property OrdOrigin() As Single
+End Interface
+
+Public Interface IFrameScale
+    ReadOnly Property UsedScaleR() As BVScale
+    ReadOnly Property UsedScaleI() As BVScale
+End Interface
+
+Public Interface IBVScale
+    Inherits IBVScaleReset
+    Property MinimalDiference() As Single
+    Property ShiftLimitsOnOverLap() As Boolean
+    Property Max() As Single
+    Property Min() As Single
+End Interface
+
+Public Interface IBVScaleScreen
+    Property ScreenMax() As Single
+    Property ScreenMin() As Single
+    ReadOnly Property ScreenDY() As Single
+End Interface
+
+Public Interface IBVScaleReadOnly
+    ReadOnly Property GetMax() As Object
+    ReadOnly Property GetMin() As Object
+    ReadOnly Property ScaledOffset() As Object
+    ReadOnly Property Condition() As Object
+    ReadOnly Property GetDY() As Single
+End Interface
+
 #End Region
 
 #Region "Interfaces for universal objects"
@@ -248,6 +300,7 @@ Public Interface IFrameOfVisor
 
 
     Inherits IGraphics, IFrameScale
+    ReadOnly Property ArrGraphs() As BVHashTable
     Sub Clear()
     Sub Refresh()
     Sub Redraw()
@@ -261,7 +314,12 @@ Public Interface IFrameXY
     ''' pairs.
     ''' </summary>
     Sub SetRanges(ByVal Xmin As Single, ByVal Xmax As Single, ByVal Ymin As Single, ByVal Ymax As Single)
-
+    ReadOnly Property FrameCalcX() As IFrameAxisXY
+    ReadOnly Property FrameCalcY() As IFrameAxisXY
+    ReadOnly Property UsedScaleX() As BVScaleDiscrete
+    ReadOnly Property UsedScaleY() As BVScale
+    Property XAxisType() As EAxisType
+    Property YAxisType() As EAxisType
 End Interface
 
 Public Interface IScalableNormalized

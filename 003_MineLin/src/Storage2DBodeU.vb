@@ -9,11 +9,11 @@ Public Class Storage2DBodeU
 
 
 #Region "Declaraciones de Variables protegidas"
-    Public Event OnDataChanged As IStorageOut.OnDataChangedEventHandler
+    Public Event OnDataChanged As IStorageOut.OnDataChangedEventHandler Implements IStorageOut.OnDataChanged
 #End Region
 
 #Region "Comunication with parent"
-    Public Event SendMessage As IisComunicable.SendMessageEventHandler
+    Public Event SendMessage As IisComunicable.SendMessageEventHandler Implements IisComunicable.SendMessage
 #End Region
 
 #Region "Declaraciones de variables privadas"

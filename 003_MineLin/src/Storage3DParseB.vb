@@ -9,7 +9,7 @@ Public Class Storage3DParseB
     Implements IStorageOut, IStorage3DBin, IInternalParse
 
 #Region "Declaraciones de variables protegidas"
-    Public Event OnDataChanged As IStorageOut.OnDataChangedEventHandler
+    Public Event OnDataChanged As IStorageOut.OnDataChangedEventHandler Implements IStorageOut.OnDataChanged
     ' Array de datos
     Protected objParse As New BVParse
     Protected ArrayValue(,) As ComplexBinomical
@@ -17,7 +17,7 @@ Public Class Storage3DParseB
 #End Region
 
 #Region "Comunication with parent"
-    Public Event SendMessage As IisComunicable.SendMessageEventHandler
+    Public Event SendMessage As IisComunicable.SendMessageEventHandler Implements IisComunicable.SendMessage
 #End Region
 
 #Region "constructor y destructor"

@@ -11,11 +11,11 @@ Public Class Storage3DParseU
     Implements IStorageOut, IStorage3DUnd, IInternalParse, IisComunicable
 
 #Region "Comunication with parent"
-    Public Event SendMessage As IisComunicable.SendMessageEventHandler
+    Public Event SendMessage As IisComunicable.SendMessageEventHandler Implements IisComunicable.SendMessage
 #End Region
 
 #Region "Declaraciones de variables protegidas"
-    Public Event OnDataChanged As IStorageOut.OnDataChangedEventHandler
+    Public Event OnDataChanged As IStorageOut.OnDataChangedEventHandler Implements IStorageOut.OnDataChanged
     ' Array de datos
     Protected ArrayValue(,) As ComplexUndefinied
     Protected objParse As New BVParse
