@@ -172,7 +172,7 @@ Public Class BVMathFunctions
         cof(1) = -86.5053203294168
         cof(2) = 24.0140982408309
         cof(3) = -1.23173957245015
-        cof(4) = -1.23173957245015
+        cof(4) = 0.001208650973866179
         cof(5) = -0.000005395239384953
         'For precision just add coefficients into the cof array.
 
@@ -812,7 +812,7 @@ Public Class BVMathFunctions
             ComplexLog10.Real = -intOverflow
             ComplexLog10.PointDescription = PointDescriptor.pOverflow
         End If
-        ComplexLog10.Imaginario = CalcAngle(Z1, True)
+        ComplexLog10.Imaginario = CalcAngle(Z1, True) / 2.302585092994046
     End Function
 
     ''' <summary>
@@ -831,7 +831,7 @@ Public Class BVMathFunctions
             ComplexLog10.Real = -intOverflow
             ComplexLog10.PointDescription = PointDescriptor.pOverflow
         End If
-        ComplexLog10.Imaginario = Z1.Angulo
+        ComplexLog10.Imaginario = Z1.Angulo / 2.302585092994046
     End Function
 
     ''' <summary>
@@ -2046,7 +2046,7 @@ Public Class BVMathFunctions
     ''' Componentes imaginarias que se conjuntan sumativamente, con los angulos</param>
     Public Sub CalcFrequency(ByVal NumberOfSamples As Long, ByVal FrequencyIndex As Long, _
                              ByVal RealIn() As Double, ByVal ImagIn() As Double, _
-                             ByVal RealOut As Double, ByVal ImagOut As Double)
+                             ByRef RealOut As Double, ByRef ImagOut As Double)
         ' Direct DFT term for a single frequency index, summed sample by sample. It uses a sine
         ' and cosine recurrence instead of calling Sin and Cos for every sample.
         Dim AMulti As Double
@@ -2069,7 +2069,7 @@ Public Class BVMathFunctions
         AMulti = 2.0 * CosOne
 
         ' Angle addition relationship for cosine and sine
-        For ISample = 0 To NumberOfSamples - 2 'by one
+        For ISample = 0 To NumberOfSamples - 1
             ' Recurrence sin(x + a) = 2·cos a·sin x − sin(x − a), and the same form for cosine.
             ' Each step moves the pair one angle step forward.
             SinZero = AMulti * SinOne - SinTwo

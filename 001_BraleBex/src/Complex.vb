@@ -40,8 +40,8 @@ Public Class Complex
         End Get
         Set(ByVal Value As Single)
             objPol.Modulo = Value
-            objBin.Real = objMath.ComplexImaginary(objPol.Modulo, objPol.Angulo)
-            objBin.Imaginario = objMath.ComplexReal(objPol.Modulo, objPol.Angulo)
+            objBin.Real = objMath.ComplexReal(objPol.Modulo, objPol.Angulo)
+            objBin.Imaginario = objMath.ComplexImaginary(objPol.Modulo, objPol.Angulo)
         End Set
     End Property
 
@@ -51,8 +51,8 @@ Public Class Complex
         End Get
         Set(ByVal Value As Single)
             objPol.Angulo = Value
-            objBin.Real = objMath.ComplexImaginary(objPol.Modulo, objPol.Angulo)
-            objBin.Imaginario = objMath.ComplexReal(objPol.Modulo, objPol.Angulo)
+            objBin.Real = objMath.ComplexReal(objPol.Modulo, objPol.Angulo)
+            objBin.Imaginario = objMath.ComplexImaginary(objPol.Modulo, objPol.Angulo)
         End Set
     End Property
 

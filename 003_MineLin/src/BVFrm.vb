@@ -470,8 +470,11 @@ Public Class BVFrm
 
         End If
         If Not Addnew Then
+            Dim strNew As String = CboString2Parse.Text
             If CboString2Parse.Items.Count > 5 Then
-                CboString2Parse.Items.Remove(1)
+                CboString2Parse.Items.RemoveAt(1)
+                ' Mono keeps the last selected index under typed text and moves the text with it.
+                CboString2Parse.Text = strNew
             End If
             CboString2Parse.Items.Add(CboString2Parse.Text)
         End If

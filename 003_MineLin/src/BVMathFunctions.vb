@@ -124,7 +124,7 @@ Public Class BVMathFunctions    'Math Error
         cof(1) = -86.5053203294168
         cof(2) = 24.0140982408309
         cof(3) = -1.23173957245015
-        cof(4) = -1.23173957245015
+        cof(4) = 0.001208650973866179
         cof(5) = -0.000005395239384953
         Dim j As Integer, ser As Double, tmp As Double, x As Double, y As Double
         y = n
@@ -571,7 +571,7 @@ Public Class BVMathFunctions    'Math Error
             ComplexLog10.Real = -BVMathFunctions.intOverflow
             ComplexLog10.PointDescription = PointDescriptor.pOverflow   'Undefinied
         End If
-        ComplexLog10.Imaginario = CalcAngle(Z1, True)
+        ComplexLog10.Imaginario = CalcAngle(Z1, True) / cteLn10
     End Function
     Public Function ComplexLog10(ByVal Z1 As ComplexPolar) As ComplexBinomical
         If Z1.Modulo > 0 Then
@@ -580,7 +580,7 @@ Public Class BVMathFunctions    'Math Error
             ComplexLog10.Real = -BVMathFunctions.intOverflow
             ComplexLog10.PointDescription = PointDescriptor.pOverflow   'Undefinied
         End If
-        ComplexLog10.Imaginario = Z1.Angulo 'Angulo No es Infinito se puede definir
+        ComplexLog10.Imaginario = Z1.Angulo / cteLn10 'Angulo No es Infinito se puede definir
     End Function
     ''' <summary>
     ''' Same power rule with a polar base: ln z = ln Modulo + j Angulo, with Angulo taken as stored.
@@ -657,7 +657,7 @@ Public Class BVMathFunctions    'Math Error
         Dim a, b, z2 As ComplexBinomical
         'w=(1/2 j)* ln((1-jz)/(1+jz))
         a.Real = 1 - Z1.Imaginario : a.Imaginario = Z1.Real
-        b.Real = 1 + Z1.Imaginario : b.Imaginario = Z1.Real
+        b.Real = 1 + Z1.Imaginario : b.Imaginario = -Z1.Real
         z2 = ComplexDivision(a, b)
         b = ComplexLn(z2)
         a.Real = 0 : a.Imaginario = -0.5
@@ -984,11 +984,11 @@ Public Class BVMathFunctions    'Math Error
     End Function
     Public Function Degree2Rad(ByVal DegreeAngle As Single, ByVal BlnBetween360 As Boolean) As Single
         Dim x As Single = ShrinkAngleDegree(DegreeAngle, True)
-        Return (x * Math.PI) / (360)
+        Return (x * Math.PI) / (180)
     End Function
     Public Function Rad2Degree(ByVal RadAngle As Single, ByVal BlnBetween360 As Boolean) As Single
         Dim x As Single = ShrinkAngle(RadAngle, True)
-        Return (x * 360) / Math.PI
+        Return (x * 180) / Math.PI
     End Function
     Public Function ShrinkAngleDegree(ByVal DegreeAngle As Single, ByVal BlnBetween360 As Boolean) As Single
         Dim w As Integer

@@ -77,7 +77,7 @@ Partial Public MustInherit Class D3DVisor3DBaseWithImplements
 
 
     Protected indexBuffer As IndexBuffer
-    Protected indices As Short()
+    Protected indices As Integer()
 
     Protected objectXLabel As Matrix
     Protected objectYLabel As Matrix
@@ -151,7 +151,7 @@ Partial Public MustInherit Class D3DVisor3DBaseWithImplements
 
     Protected EnableRotation As Boolean
     Protected EnableMouseRotation As Boolean
-    Private TypeOfGraph As GraphType
+    Protected TypeOfGraph As GraphType
 
     ''' <summary>
     ''' mathObject must exist before XRotation or YRotation are used. intGraphColorMode is set

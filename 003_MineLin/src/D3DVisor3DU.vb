@@ -150,6 +150,7 @@ Public Class D3DVisor3DU
                     intYScale = objScale.Scale
                     'Subgraph
                     SubGraphMode = SU.SubGraphMode
+                    TypeOfGraph = SU.GraphMode
                     'Thus
                     vert_size = points.GetUpperBound(0) * 6 * points.GetUpperBound(1)
                     RefreshInternalValues()
@@ -263,9 +264,10 @@ Public Class D3DVisor3DU
             SU.ScaleY.ScreenMax = MaxBufferValue
             SU.ScaleY.ScreenMin = MinBufferValue
             objScale = SU.ScaleY
-            intYScale = objScale.Scale
+            If blnAutoResize Then intYScale = objScale.Scale
             'SubGraph
             TypeOfSubGraph = SU.SubGraphMode
+            TypeOfGraph = SU.GraphMode
             'Form
             vert_size = points.GetUpperBound(0) * 6 * points.GetUpperBound(1)
             ' The subgraph mode above is written to the field, not the property.
@@ -415,7 +417,7 @@ Public Class D3DVisor3DU
                                        CustomVertex.PositionColored.Format, _
                                        Pool.Default)
 
-        indexBuffer = New IndexBuffer(GetType(Int16), vert_size, intDevice, Usage.WriteOnly, Pool.Default)
+        indexBuffer = New IndexBuffer(GetType(Int32), vert_size, intDevice, Usage.WriteOnly, Pool.Default)
         ' Indices gets the same vert_size length as the index buffer that SetData copies it into.
         ReDim Indices(vert_size - 1)
     End Sub
@@ -423,13 +425,13 @@ Public Class D3DVisor3DU
     ''' <summary>
     ''' Nothing is built until EngineState is EReady. RefreshInternalValues runs before the buffers
     ''' are filled because vertex colours come from objRGBValue, which it resets to the new scale.
-    ''' Buffers are created on the first redraw only.
+    ''' Buffers are made again whenever the grid size changes.
     ''' </summary>
     Public Overrides Sub RedrawAll()
         If EngineState <> EEngineState.EReady Then Exit Sub
         RefreshInternalValues()
         SetUpScaleAndAxisLabels()
-        If vertexBufferAxis Is Nothing Then InitializeVertex()
+        If vertexBufferAxis Is Nothing OrElse indices.Length <> vert_size Then InitializeVertex()
         CreateVertexBufferAxis(vertexBufferAxis)
         CreateVertexBufferValue(vertexBufferValue)
         CreateIndexBuffer(indexBuffer)
@@ -540,14 +542,13 @@ Public Class D3DVisor3DU
         For latestV = 1 To points.GetUpperBound(0) - 2
             For latestU = 1 To points.GetUpperBound(1) - 2
                 indexCounter = 6 * (latestU - 1 + (latestV - 1) * points.GetUpperBound(0))
-                ' Indices are Int16, so every vertex number must stay at or below 32767. CShort
-                ' throws an OverflowException beyond that.
-                Indices(indexCounter) = CShort((latestV - 1) * points.GetUpperBound(0) + (latestU - 1))
-                Indices(indexCounter + 1) = CShort((latestV - 0) * points.GetUpperBound(0) + (latestU - 1))
-                Indices(indexCounter + 2) = CShort((latestV - 1) * points.GetUpperBound(0) + (latestU - 0))
-                Indices(indexCounter + 3) = CShort((latestV - 1) * points.GetUpperBound(0) + (latestU - 0))
-                Indices(indexCounter + 4) = CShort((latestV - 0) * points.GetUpperBound(0) + (latestU - 1))
-                Indices(indexCounter + 5) = CShort((latestV - 0) * points.GetUpperBound(0) + (latestU - 0))
+                ' Indices are Int32, so the 500 x 500 grid that the points up-down allows fits.
+                Indices(indexCounter) = CInt((latestV - 1) * points.GetUpperBound(0) + (latestU - 1))
+                Indices(indexCounter + 1) = CInt((latestV - 0) * points.GetUpperBound(0) + (latestU - 1))
+                Indices(indexCounter + 2) = CInt((latestV - 1) * points.GetUpperBound(0) + (latestU - 0))
+                Indices(indexCounter + 3) = CInt((latestV - 1) * points.GetUpperBound(0) + (latestU - 0))
+                Indices(indexCounter + 4) = CInt((latestV - 0) * points.GetUpperBound(0) + (latestU - 1))
+                Indices(indexCounter + 5) = CInt((latestV - 0) * points.GetUpperBound(0) + (latestU - 0))
             Next latestU
         Next latestV
         iB.SetData(Indices, 0, LockFlags.None)

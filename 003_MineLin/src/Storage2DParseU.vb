@@ -402,6 +402,7 @@ Public MustInherit Class StorageBase
         End Get
         Set(ByVal Value As Single)
             intScaleX.Min = Value
+            RaiseDataChanged()
         End Set
     End Property
     'Cuidado, cuando se modifica el valor se dispara el evento        
@@ -411,8 +412,17 @@ Public MustInherit Class StorageBase
         End Get
         Set(ByVal Value As Single)
             intScaleX.Max = Value
+            RaiseDataChanged()
         End Set
     End Property
+    ''' <summary>
+    ''' Marks the samples stale and raises OnDataChanged, for the range setters of this class and
+    ''' of the 3D grid.
+    ''' </summary>
+    Protected Sub RaiseDataChanged()
+        intDataChanged = True
+        RaiseEvent OnDataChanged(Me, New EventArgs)
+    End Sub
     Public ReadOnly Property DX() As Single
         Get
             Return intScaleX.GetDY

@@ -18,6 +18,7 @@ Public MustInherit Class Storage3DBase
         End Get
         Set(ByVal Value As Single)
             intStartY = Value
+            RaiseDataChanged()
         End Set
     End Property
 
@@ -27,6 +28,7 @@ Public MustInherit Class Storage3DBase
         End Get
         Set(ByVal Value As Single)
             intEndY = Value
+            RaiseDataChanged()
         End Set
     End Property
 

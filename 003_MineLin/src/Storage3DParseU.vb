@@ -192,6 +192,14 @@ Public Class Storage3DParseU
         ' Point counts are updated before Reset() reallocates, so the new array uses them.
         Erase ArrayValue
         Reset()
+        RaiseDataChanged()
+    End Sub
+
+    ''' <summary>
+    ''' The range setters of the base classes raise the base event; listeners hear this one.
+    ''' </summary>
+    Private Sub OnRangeChanged(ByVal sender As Object, ByVal e As EventArgs) Handles MyBase.OnDataChanged
+        RaiseEvent OnDataChanged(Me, e)
     End Sub
 
     Public Sub Storage() Implements IStorage.Storage
@@ -236,7 +244,8 @@ Public Class Storage3DParseU
                 Next j
             Next i
         Else
-            ' Polar views store the polar form and track modulus and angle on the two scales.
+            ' Polar views store modulus and angle in the real and imaginary slots, as the complex
+            ' branch does, and track them on the two scales.
             Dim C As New Complex
             For i = 0 To intMaxX
                 Dim dLocalX As Single
@@ -245,7 +254,8 @@ Public Class Storage3DParseU
                     Dim dLocalY As Single
                     dLocalY = dY * j + intStartY
                     C.binomical = objParse.Calc(dLocalX, dLocalY)
-                    ArrayValue(i, j).polar = C.polar
+                    ArrayValue(i, j).real = C.polar.Modulo
+                    ArrayValue(i, j).imaginario = C.polar.Angulo
                     intScaleReal.StorageMax(C.modulo)
                     intScaleImag.StorageMax(C.angulo)
                 Next j
