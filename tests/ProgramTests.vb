@@ -125,4 +125,122 @@ Public Class ProgramTests
         frm.ChkXYProportional.Checked = True
         Assert.True(Visor(frm).PlaneXYIsProportional)
     End Sub
+
+    <Fact>
+    Public Sub P6_EachColourModeWritesItsAxisColourIntoTheBuffer()
+        Dim modes = {(frm.MenuItemPrinterMode, Color.Black), (frm.MenuItemUserMode, Color.LightCyan), (frm.MenuItemScreenMode, Color.White)}
+        For Each m In modes
+            m.Item1.PerformClick()
+            Assert.True(m.Item1.Checked)
+            Assert.Equal(m.Item2.ToArgb(), AxisVertices(Visor(frm))(0).Color)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub P6_AGradientRecoloursTheSurfaceAndMovesTheMenuCheck()
+        Dim before = Vertices(Visor(frm)).Select(Function(p) p.Color).ToArray()
+        frm.MnuItmColorEmerald.PerformClick()
+        Assert.True(frm.MnuItmColorEmerald.Checked)
+        Assert.False(frm.MnuItmColorFire.Checked)
+        Assert.NotEqual(before, Vertices(Visor(frm)).Select(Function(p) p.Color).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub P6_CustomReadsColorEscaleFromTheCurrentFolderOrKeepsTheCheck()
+        Dim folder = IO.Path.Combine(IO.Path.GetTempPath(), "minelin-colours")
+        IO.Directory.CreateDirectory(folder)
+        Dim old = Environment.CurrentDirectory
+        Try
+            Environment.CurrentDirectory = folder
+            IO.File.Delete(IO.Path.Combine(folder, "ColorEscale.bmp"))
+            frm.MnuItmColorNViolet.PerformClick()
+            frm.MnuItmColorCustom.PerformClick()
+            Assert.True(frm.MnuItmColorNViolet.Checked)
+            Assert.False(frm.MnuItmColorCustom.Checked)
+            Using bmp As New Bitmap(102, 500)
+                Using g = Graphics.FromImage(bmp)
+                    g.Clear(Color.Magenta)
+                End Using
+                bmp.Save(IO.Path.Combine(folder, "ColorEscale.bmp"), Imaging.ImageFormat.Bmp)
+            End Using
+            frm.MnuItmColorCustom.PerformClick()
+            Assert.True(frm.MnuItmColorCustom.Checked)
+            Assert.All(Vertices(Visor(frm)), Sub(p) Assert.Equal(Color.Magenta.ToArgb(), p.Color))
+        Finally
+            Environment.CurrentDirectory = old
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub P8_ADragOnThePanelTurnsTheSurface()
+        Dim v = Visor(frm)
+        Dim x0 = v.XRotation, y0 = v.YRotation
+        For i = 1 To 20
+            CallMethod(frm.Panel1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 100 - 3 * i, 100 + 3 * i, 0))
+            LoopPass(frm)
+        Next
+        Assert.NotEqual(x0, v.XRotation)
+        Assert.NotEqual(y0, v.YRotation)
+        Dim x1 = v.XRotation
+        CallMethod(frm.Panel1, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, 10, 10, 0))
+        LoopPass(frm)
+        Assert.Equal(x1, v.XRotation)
+    End Sub
+
+    <Fact>
+    Public Sub P8_AClickOnThePanelShowsTheVisorWhoseRotationIsInDegrees()
+        frm.PropertyGrid1.SelectedObject = Nothing
+        CallMethod(frm, "OnPanel_Click", frm.Panel1, EventArgs.Empty)
+        Assert.Same(Visor(frm), frm.PropertyGrid1.SelectedObject)
+        Visor(frm).XRotation = 90
+        Assert.Equal(Math.PI / 2, CSng(GetField(Visor(frm), "xAngle")), 4)
+        Assert.Equal(90, Visor(frm).XRotation)
+        Visor(frm).YRotation = -115
+        Assert.Equal(-115 * Math.PI / 180, CSng(GetField(Visor(frm), "yAngle")), 4)
+    End Sub
+
+    <Fact>
+    Public Sub P8_FullScreenMovesTheDrawingAndBack()
+        frm.MnuItmFullScreen.PerformClick()
+        Dim fs = Application.OpenForms.OfType(Of FrmFullScreen)().Single()
+        Assert.True(frm.MnuItmFullScreen.Checked)
+        Assert.Same(fs, Device(frm).Target)
+        frm.MnuItmFullScreen.PerformClick()
+        Assert.False(frm.MnuItmFullScreen.Checked)
+        Assert.Same(frm.Panel1, Device(frm).Target)
+        Assert.Empty(Application.OpenForms.OfType(Of FrmFullScreen)())
+        LoopPass(frm)
+        Assert.Equal(49 * 49, Vertices(Visor(frm)).Length)
+    End Sub
+
+    <Fact>
+    Public Sub P8_EscLeavesFullScreen()
+        frm.MnuItmFullScreen.PerformClick()
+        Application.OpenForms.OfType(Of FrmFullScreen)().Single().Close()
+        Assert.False(frm.MnuItmFullScreen.Checked)
+        Assert.Same(frm.Panel1, Device(frm).Target)
+    End Sub
+
+    <Fact>
+    Public Sub P8_CopyToClipboardSaysItIsNotDoneIn3D()
+        frm.MenuItemCopy.PerformClick()
+        Assert.Equal("Copy Does Not implemented in 3D Graph", frm.SttsBrPnl1.Text)
+    End Sub
+
+    <Fact>
+    Public Sub P8_AboutShowsUntilClosed()
+        Dim seen As FrmAbout = Nothing
+        Dim t As New Timer With {.Interval = 50}
+        AddHandler t.Tick, Sub()
+                               seen = Application.OpenForms.OfType(Of FrmAbout)().FirstOrDefault()
+                               If seen IsNot Nothing Then
+                                   t.Stop()
+                                   CType(seen.AcceptButton, Button).PerformClick()
+                               End If
+                           End Sub
+        t.Start()
+        frm.MenuItemAbout.PerformClick()
+        Assert.NotNull(seen)
+        Assert.False(seen.Created)
+    End Sub
 End Class

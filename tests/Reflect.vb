@@ -62,6 +62,10 @@ Friend Module Reflect
         Return CType(GetField(frm, "objStorage3D"), Storage3DParseU)
     End Function
 
+    Function Device(ByVal frm As BVFrm) As Device
+        Return CType(GetField(Visor(frm), "intDevice"), Device)
+    End Function
+
     Function Vertices(ByVal v As D3DVisor3DU) As CustomVertex.PositionColored()
         Return CType(CType(GetField(v, "vertexBufferValue"), VertexBuffer).Lock(0, LockFlags.None), CustomVertex.PositionColored())
     End Function

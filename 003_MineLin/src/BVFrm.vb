@@ -803,13 +803,30 @@ Public Class BVFrm
         MnuItmColorNViolet.Checked = False
     End Sub
 
-    Private Sub Copy()
+    Private Sub Copy() Handles MenuItemCopy.Click
         If RunningDemo = DemoRuning.Normal3D Or RunningDemo = DemoRuning.Demo1 Or RunningDemo = DemoRuning.Demo2 Then
             SttsBrPnl1.Text = "Copy Does Not implemented in 3D Graph"
         End If
     End Sub
 
+    ''' <summary>
+    ''' Moves the drawing between a full-screen FrmFullScreen and Panel1. Closing the full-screen
+    ''' window (Esc) comes back here and returns to Panel1.
+    ''' </summary>
     Private Sub MnuItmFullScreen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MnuItmFullScreen.Click
+        If frmFS Is Nothing Then
+            frmFS = New FrmFullScreen
+            AddHandler frmFS.FormClosed, AddressOf MnuItmFullScreen_Click
+            frmFS.Show()
+            MnuItmFullScreen.Checked = Engine3D.CreateNewGraphics(frmFS, objVisor3D)
+        Else
+            Dim frmClosing As FrmFullScreen = frmFS
+            frmFS = Nothing
+            RemoveHandler frmClosing.FormClosed, AddressOf MnuItmFullScreen_Click
+            If sender IsNot frmClosing Then frmClosing.Close()
+            MnuItmFullScreen.Checked = False
+            Engine3D.CreateNewGraphics(Panel1, objVisor3D)
+        End If
     End Sub
 
     ''' <summary>
