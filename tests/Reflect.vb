@@ -48,10 +48,17 @@ Friend Module Reflect
         Return frm
     End Function
 
-    ''' <summary>One pass of Main's loop while no demo runs.</summary>
+    ''' <summary>One pass of Main's loop: a running demo steps, the engine draws.</summary>
     Sub LoopPass(ByVal frm As BVFrm)
+        If CBool(GetField(frm, "EnableDemos")) AndAlso frm.barrier.State = BarrierState.BRunning Then frm.RunDemo()
         CType(GetField(frm, "Engine3D"), D3DEngineManager).Refresh()
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>A click on a toolbar button; a toggle button changes its state first.</summary>
+    Sub ClickToolBar(ByVal frm As BVFrm, ByVal button As ToolBarButton)
+        If button.Style = ToolBarButtonStyle.ToggleButton Then button.Pushed = Not button.Pushed
+        CallMethod(frm, "ToolBarMain_ButtonClick", frm.ToolBarMain, New ToolBarButtonClickEventArgs(button))
     End Sub
 
     Function Visor(ByVal frm As BVFrm) As D3DVisor3DU

@@ -190,7 +190,7 @@ Public Class BVFrm
         ' Blocked so that unchecking ChkAutoScale below does not reach its handler and change
         ' objVisor3D.AutoScale.
         blnAllowEvents = False
-        objVisor3D.SubGraphMode = SubGraphType.TReal
+        objStorage3D.SubGraphMode = SubGraphType.TReal
         objVisor3D.ResetScale = False
         ChkAutoScale.Checked = False
         objVisor3D.ScaleGral = 0.8
@@ -286,7 +286,7 @@ Public Class BVFrm
             TlBrBtnDemo1.Visible = True
             TlBrBtnDemo2.Visible = True
             PropertyGrid1.Visible = True
-            objVisor3D.SubGraphMode = SubGraphType.TReal
+            objStorage3D.SubGraphMode = SubGraphType.TReal
             objStorage3D.GraphMode = GraphType.Complex
             objVisor3D.ResetScale = False
             ' Named k to match the parameter used in InitParseStrParam.

@@ -183,13 +183,9 @@ Public Class BVRealBarrier
 	Public Sub OnTick(ByVal sender As Object, ByVal e As ElapsedEventArgs) Handles tm.Elapsed
 		tm.Stop()
 
-		' Tick is raised only in go-and-come mode.
-		If intRunType = BarrierRunTypes.BRunGoAndCome Then
-			If blnGo Then StepForward(True) Else StepForward(False)
-
-			RaiseEvent Tick(Me)
-		Else : StepForward(True)
-		End If
+		' CalcNextValue turns a go-and-come run at either end itself, so every tick steps forward.
+		StepForward(True)
+		RaiseEvent Tick(Me)
 	End Sub
 
 	''' <summary>
@@ -400,7 +396,7 @@ Public Class BVComplexBarrier
 
         Public Function CalcNextValue() As Complex
                 intBarrierState = BarrierState.BStopped
-                Dim temp As Complex
+                Dim temp As New Complex
 
                 If intRunType = BarrierRunTypes.BRunAndReStart Then
                         If internalValue.modulo < Max.modulo Then  'not the max
@@ -420,7 +416,7 @@ Public Class BVComplexBarrier
                         temp = Min
                 End If
 
-                temp = internalValue
+                internalValue = temp
 
                 If intFireType = FireTypes.FInternal Then
                         intBarrierState = BarrierState.BRunning
