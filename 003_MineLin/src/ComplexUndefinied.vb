@@ -40,9 +40,9 @@ Public Structure ComplexUndefinied
             Select Case intETypeOfComplex
                 Case ETypeOfComplex.Binomical : intX = Value
                 Case Else
-                    ' We change the coordenate system and update only the parameter angle, modulo is the same:
-                    ' for angulo -> 0, so We can calculate X with the Y value of the current X in the cartesian plane
-                    intX = objMath.ComplexModule(Value, intY)
+                    ' The imaginary part is kept and the new pair is stored back in polar form.
+                    Dim CPol As ComplexPolar = objMath.ComplexBin2Pol(Value, imaginario)
+                    intX = CPol.Modulo : intY = CPol.Angulo
             End Select
         End Set
     End Property
@@ -57,9 +57,8 @@ Public Structure ComplexUndefinied
             Select Case intETypeOfComplex
                 Case ETypeOfComplex.Binomical : intY = Value
                 Case Else
-                    ' We change the coordenate system and update only the parameter angle, modulo is the same:
-                    ' for angulo -> 0, so We can calculate X with the Y value of the current X in the cartesian plane
-                    intY = objMath.ComplexModule(intX, Value)
+                    Dim CPol As ComplexPolar = objMath.ComplexBin2Pol(real, Value)
+                    intX = CPol.Modulo : intY = CPol.Angulo
             End Select
         End Set
     End Property
@@ -74,8 +73,9 @@ Public Structure ComplexUndefinied
             Select Case intETypeOfComplex
                 Case ETypeOfComplex.Polar : intX = Value
                 Case Else
-                    ' Same conversion but now we need for the angulo the actual founded Y in the cartesian plane
-                    intX = objMath.ComplexReal(Value, intY)
+                    ' The angle is kept and the new pair is stored back in binomial form.
+                    Dim CBin As ComplexBinomical = objMath.ComplexPol2Bin(Value, angulo)
+                    intX = CBin.Real : intY = CBin.Imaginario
             End Select
         End Set
     End Property
@@ -90,8 +90,8 @@ Public Structure ComplexUndefinied
             Select Case intETypeOfComplex
                 Case ETypeOfComplex.Polar : intY = Value
                 Case Else
-                    ' Same conversion but now we need for the angulo the actual founded Y in the cartesian plane
-                    intY = objMath.ComplexImaginary(intX, Value)
+                    Dim CBin As ComplexBinomical = objMath.ComplexPol2Bin(modulo, Value)
+                    intX = CBin.Real : intY = CBin.Imaginario
             End Select
         End Set
     End Property
