@@ -3,6 +3,9 @@
 Imports System.Reflection
 Imports Microsoft.DirectX.Direct3D
 
+' Windows Forms on Mono takes one thread at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 Friend Module Reflect
     Private Const Any As BindingFlags = BindingFlags.Public Or BindingFlags.NonPublic Or BindingFlags.Instance
 

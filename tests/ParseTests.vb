@@ -1,0 +1,87 @@
+' L4: BVParse alone; L5: the grid storages.
+Imports System.Numerics
+
+Public Class ParseTests
+    Private Shared Function Bin(ByVal re As Single, ByVal im As Single) As ComplexBinomical
+        Return New ComplexBinomical With {.Real = re, .Imaginario = im}
+    End Function
+
+    <Fact>
+    Public Sub L4_AFormulaInZ()
+        Dim p As New BVParse("sin(z)+z^2")
+        Assert.NotEqual(BVParse.TypeOfFunction.fError, p.Parse())
+        Assert.Equal(TypeOfParseError.ParseOk, p.ParseResult)
+        Dim r = p.Calc(Bin(1.5, -0.7))
+        Dim z As New Complex(1.5, -0.7)
+        Dim e = Complex.Sin(z) + z * z
+        Assert.Equal(e.Real, r.Real, 3)
+        Assert.Equal(e.Imaginary, r.Imaginario, 3)
+        Assert.Equal(TypeOfCalcError.NoError, p.CalcResult)
+    End Sub
+
+    <Fact>
+    Public Sub L4_AFormulaInXAndY()
+        Dim p As New BVParse("x^2-3*y")
+        p.Parse()
+        Assert.Equal(4 - 3 * -2.0F, p.Calc(2.0F, -2.0F).Real, 4)
+    End Sub
+
+    <Fact>
+    Public Sub L4_AParameterChangesTheResultAndRaisesTheEvent()
+        Dim p As New BVParse("k*z")
+        Dim k As New Parameters With {.Name = "k"}
+        k.Value.real = 2
+        Assert.Equal(AddParamResult.Added, p.addParam(k))
+        p.Parse()
+        Assert.Equal(6.0F, p.Calc(Bin(3, 0)).Real, 4)
+        Dim changed As ParseEventArgs = Nothing
+        AddHandler p.OnParamsChanged, Sub(s, e) changed = e
+        k.Value.binomical = Bin(0, 1)
+        Assert.True(p.ModifyParam(k))
+        Assert.Equal(AddParamResult.Changed, changed.paramChangedResult)
+        Assert.Equal(3.0F, p.Calc(Bin(3, 0)).Imaginario, 4)
+        Assert.True(p.RemoveParam("k"))
+        Assert.False(p.ModifyParam(k))
+    End Sub
+
+    <Fact>
+    Public Sub L4_ParseAndCalcErrors()
+        Dim p As New BVParse("sin(z")
+        Assert.Equal(BVParse.TypeOfFunction.fError, p.Parse())
+        Assert.NotEqual(TypeOfParseError.ParseOk, p.ParseResult)
+        p.strToParse = "foo(z)"
+        Assert.Equal(BVParse.TypeOfFunction.fError, p.Parse())
+        p.strToParse = "1/z"
+        p.Parse()
+        Assert.Equal(TypeOfParseError.ParseOk, p.ParseResult)
+        Assert.Throws(Of Exception)(Sub() p.strToParse = "")
+        Assert.Equal(TypeOfParseError.ENoString, p.ParseResult)
+    End Sub
+
+    <Fact>
+    Public Sub L5_Storage3DParseUSamplesFOfZOrFOfXYOnItsGrid()
+        Dim s As New Storage3DParseU With {.StrToParse = "z^2", .SubGraphMode = SubGraphType.TReal}
+        s.Reset(5)
+        Dim a = s.DataArray
+        Assert.Equal(4, a.GetUpperBound(0))
+        Dim z As New Complex(-10 + 5 * 3, -10 + 5 * 1)
+        Assert.Equal((z * z).Real, a(3, 1).real, 3)
+        s.SubGraphMode = SubGraphType.TImag
+        Assert.Equal((z * z).Imaginary, s.DataArray(3, 1).imaginario, 3)
+        s.GraphMode = GraphType.TwoVariablesXY
+        s.StrToParse = "x-y"
+        s.SubGraphMode = SubGraphType.TModule
+        s.StartX = 0
+        Assert.Equal(Math.Abs(0 + 2.5 * 3 - (-10 + 5 * 4)), s.DataArray(3, 4).real, 3)
+    End Sub
+
+    <Fact>
+    Public Sub L5_Storage3DParseBSamplesItsGridAfterReset()
+        Dim s As New Storage3DParseB With {.StrToParse = "z*j"}
+        s.Reset(3, 3)
+        Dim a = s.DataArray
+        Assert.Equal(10.0F, a(0, 0).Real, 4)
+        Assert.Equal(-10.0F, a(0, 0).Imaginario, 4)
+        Assert.Equal(-10.0F, a(2, 2).Real, 4)
+    End Sub
+End Class
