@@ -186,7 +186,7 @@ Public MustInherit Class BVFrameCalcBase
         End If
         blnIsCalculated = True
     End Sub
-    Public Overrides Sub Reset(ByVal Min As Single, ByVal Max As Single)
+    Public Overrides Sub Reset(ByVal Min As Single, ByVal Max As Single) Implements IBVScaleReset.Reset
         MaxValue = Max
         intSecondMaxValue = Max
         MinValue = Min

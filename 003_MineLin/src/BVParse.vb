@@ -2073,6 +2073,9 @@ Public Class BVParse
             Throw New Exception("Must specify a valid String")
         ElseIf OpResult = TypeOfParseError.Initialized Then
             Parse = DoParse()
+        Else
+            ' Already parsed: the kind of function found, or fError for a formula that failed.
+            Parse = If(OpResult = TypeOfParseError.ParseOk, TypeOfFunc, TypeOfFunction.fError)
         End If
 
     End Function

@@ -809,7 +809,7 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
                 Me.intCurrentGraph = v(0)
             End If
         End If
-        Me.RefreshSelectedGraph(Me.intCurrentGraph.Id)
+        If Me.intCurrentGraph IsNot Nothing Then Me.RefreshSelectedGraph(Me.intCurrentGraph.Id)
         Return CType(Me.BmpValues.Clone, Image)
     End Function
 

@@ -143,7 +143,7 @@ Public Class Storage2DBodeU
 #End Region
 
 #Region "Methods"
-    Public Sub Reset()
+    Public Overloads Sub Reset()
         intScaleReal.Reset()
         intScaleImag.Reset()
         ' ReDim without Preserve discards the old samples. The new length follows the current
@@ -155,7 +155,7 @@ Public Class Storage2DBodeU
         RaiseEvent OnDataChanged(Me, New EventArgs)
     End Sub
 
-    Public Sub Reset(ByVal Points As Single)
+    Public Overloads Overrides Sub Reset(ByVal Points As Single)
         ' The point count must change before Reset() so that the arrays are reallocated at the new
         ' size.
         intScaleX.NumberOfPoints = Points
@@ -234,7 +234,7 @@ Public Class Storage2DBodeU
     ''' </summary>
     Private Sub StorageLin()
         Dim i As Int32
-        Dim intLocalMin As Integer
+        Dim intLocalMin As Single
         Dim intNumberOfPoints As Integer
         Dim dY As Single
         intLocalMin = intScaleX.Min

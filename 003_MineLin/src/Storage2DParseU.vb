@@ -500,10 +500,10 @@ Public MustInherit Class Storage2D
         PCondition = TypeOfCondition.CReady
     End Sub
     ''' <summary>
-    ''' The Single value is rounded to Integer by banker's rounding, so 2.5 becomes 2. This
-    ''' overload does not resize the arrays.
+    ''' The Single value is rounded to Integer by banker's rounding, so 2.5 becomes 2. A derived
+    ''' storage overrides this to resize its arrays.
     ''' </summary>
-    Overloads Sub Reset(ByVal Points As Single)
+    Overloads Overridable Sub Reset(ByVal Points As Single)
         intScaleX.NumberOfPoints = Points
         Reset()
     End Sub
@@ -541,7 +541,7 @@ Public MustInherit Class Storage2D
     Protected Sub ConvertTo()
         Dim Index As Integer
         For Index = 0 To ArrayValue.GetUpperBound(0)
-            ArrayValue(Index).ConvertTo(TypeOfSubGraph, True)
+            ArrayValue(Index).ConvertTo(If(TypeOfSubGraph = SubGraphType.TReal Or TypeOfSubGraph = SubGraphType.TImag, ETypeOfComplex.Binomical, ETypeOfComplex.Polar), True)
         Next
     End Sub
 
@@ -556,6 +556,8 @@ Public Class Storage2DParseU
     Public Shadows Event OnDataChanged As IStorageOut.OnDataChangedEventHandler Implements IStorageOut.OnDataChanged
     Public Sub New()
         intDataChanged = True
+        ' y = f(x) is plotted as its real part unless the caller picks another view.
+        TypeOfSubGraph = SubGraphType.TReal
         ' These hold 50 elements, to match the 50 points set in StorageBase.New.
         ReDim ArrayValue(49)
         ReDim ArrayX(49)
@@ -648,6 +650,7 @@ Public Class Storage2DParseU
     End Property
     Function addParam(ByVal newParam As Parameters) As AddParamResult
         Dim ParamResult As AddParamResult = objParse.addParam(newParam)
+        Return ParamResult
     End Function
     'cambia el tipo de grafica a mostrar 
     Property SubGraphMode() As SubGraphType Implements IStorage.SubGraphMode
@@ -658,6 +661,9 @@ Public Class Storage2DParseU
             If Not TypeOfSubGraph = Value Then
                 TypeOfSubGraph = Value
                 ConvertTo()
+                ' The scales follow the view, so the samples are taken again.
+                intDataChanged = True
+                RaiseEvent OnDataChanged(Me, New System.EventArgs)
             End If
         End Set
     End Property
@@ -706,11 +712,12 @@ Public Class Storage2DParseU
     ''' The data is marked dirty whatever ParamResult reports, but OnDataChanged is not raised.
     ''' </summary>
     Overloads Function ModifyParam(ByVal ModParam As Parameters) As AddParamResult
-        Dim ParamResult As AddParamResult = objParse.ModifyParam(ModParam)
+        Dim ParamResult As AddParamResult = If(objParse.ModifyParam(ModParam), AddParamResult.Changed, AddParamResult.NoAvailable)
         If ParamResult = AddParamResult.Changed Then
             intDataChanged = True
         End If
         intDataChanged = True
+        Return ParamResult
     End Function
     ''' <summary>
     ''' Resizing the arrays to NumberOfPoints discards every stored sample. Listeners are then
@@ -726,7 +733,7 @@ Public Class Storage2DParseU
         intDataChanged = True
         RaiseEvent OnDataChanged(Me, New System.EventArgs)
     End Sub
-    Public Overloads Sub Reset(ByVal Points As Single)
+    Public Overloads Overrides Sub Reset(ByVal Points As Single)
         Reset(Points, Points)
     End Sub
     ''' <summary>
@@ -757,7 +764,7 @@ Public Class Storage2DParseU
     ''' </summary>
     Public Sub Storage() Implements IStorage.Storage
         Dim DY As Single
-        Dim Min As Integer
+        Dim Min As Single
         Dim NPoints As Integer
         If intDataChanged Then
             If objParse.Parse() <> BVParse.TypeOfFunction.fError Then

@@ -956,8 +956,9 @@ Public Class Visor2DMultiGraph
     End Sub
 
     ''' <summary>
-    ''' Appends polylines to graph.ArrayLines (real part) and graph.ArrayLinesI (imaginary part)
-    ''' in the current frame's pixel coordinates. It never clears them, so callers clear both
+    ''' Appends polylines to graph.ArrayLines (real part, or modulus in the modulus and angle
+    ''' views) and graph.ArrayLinesI (imaginary part, or angle) in the current frame's pixel
+    ''' coordinates. It never clears them, so callers clear both
     ''' lists first or the old lines stay drawn. The current frame must be an IFrameXY.
     ''' </summary>
     Protected Sub ConstructArrayPoints(ByVal graph As GraphOfVisor2D, ByVal CurrentScaleX As BVScaleDiscrete)
@@ -975,6 +976,7 @@ Public Class Visor2DMultiGraph
             screenMin = A.FrameCalcY.ScreenMin + A.FrameCalcY.ScreenDY * 3
 
             B = graph.ObjStorage
+            Dim polarView As Boolean = graph.TypeOfSubGraph = SubGraphType.TModule Or graph.TypeOfSubGraph = SubGraphType.TAngle
 
             If B IsNot Nothing Then
                 dataArr = B.DataArray
@@ -993,7 +995,7 @@ Public Class Visor2DMultiGraph
                 j = 0
                 For i = 0 To dataArr.GetUpperBound(0)
                     grX = A.FrameCalcX.Calc(indArr(i).real)
-                    grY = A.FrameCalcY.Calc(dataArr(i).real)
+                    grY = A.FrameCalcY.Calc(If(polarView, dataArr(i).modulo, dataArr(i).real))
 
                     ' A sample outside the band closes the current run. The curve is split
                     ' into separate polylines with a gap, instead of one line drawn to the
@@ -1028,20 +1030,20 @@ Public Class Visor2DMultiGraph
                 ' current graph is then set to show the imaginary part.
                 ReDim auxPoints(1)
                 grX = A.FrameCalcX.Calc(indArr(0).real)
-                grY = A.FrameCalcY.Calc(dataArr(0).real)
+                grY = A.FrameCalcY.Calc(If(polarView, dataArr(0).modulo, dataArr(0).real))
                 auxPoints(0) = New PointF(grX, grY)
                 grX = A.FrameCalcX.Calc(indArr(indArr.GetUpperBound(0)).real)
                 auxPoints(1) = New PointF(grX, grY)
 
                 graph.ArrayLines.Add(auxPoints)
-                intGraphN.Show = GraphShow.Imaginary
+                graph.Show = GraphShow.Imaginary
             End If
             '-------------------------------
             If Not B.ScaleI.GetDY = 0 Or Not B.ScaleI.Offset = 0 Then
                 j = 0
                 For i = 0 To dataArr.GetUpperBound(0)
                     grX = A.FrameCalcX.Calc(indArr(i).real)
-                    grY = A.FrameCalcY.Calc(dataArr(i).imaginario)
+                    grY = A.FrameCalcY.Calc(If(polarView, dataArr(i).angulo, dataArr(i).imaginario))
 
                     If grY >= screenMax And grY <= screenMin Then
                         ReDim Preserve auxPoints(j)
@@ -1066,7 +1068,7 @@ Public Class Visor2DMultiGraph
                 ' Same flat-part rule for the imaginary part, without changing Show.
                 ReDim auxPoints(1)
                 grX = A.FrameCalcX.Calc(indArr(0).real)
-                grY = A.FrameCalcY.Calc(dataArr(0).imaginario)
+                grY = A.FrameCalcY.Calc(If(polarView, dataArr(0).angulo, dataArr(0).imaginario))
                 auxPoints(0) = New PointF(grX, grY)
                 grX = A.FrameCalcX.Calc(indArr(indArr.GetUpperBound(0)).real)
                 auxPoints(1) = New PointF(grX, grY)
