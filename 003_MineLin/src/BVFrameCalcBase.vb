@@ -41,6 +41,10 @@ Public MustInherit Class BVFrameCalcBase
 
 #Region "Eventos"
     Public Event SendMessage(ByVal sender As Object, ByVal EventMessage As String) Implements IisComunicable.SendMessage
+
+    Protected Sub RaiseMessage(ByVal EventMessage As String)
+        RaiseEvent SendMessage(Me, EventMessage)
+    End Sub
 #End Region
 
 #Region "Metodos Mustoverrided"

@@ -8,9 +8,6 @@ Imports BVMathLibrary
 Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
   Implements IFrameAxisXY
 
-#Region "Events"
-  Public Event SendMessage(ByVal sender As Object, ByVal S As String)
-#End Region
 #Region "Miembros"
   Protected subAxisOffsetValue As Single
   Protected subAxisOffset As Single
@@ -33,7 +30,7 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
       AxisType = EAxisType.Linear
     End Get
     Set(ByVal axisValue As EAxisType)
-      RaiseEvent SendMessage(Me, "Only Linear Scale for Complex Plain is implemented")
+      RaiseMessage("Only Linear Scale for Complex Plain is implemented")
     End Set
   End Property
 
@@ -364,14 +361,6 @@ End Class
 ''' </summary>
 Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
 
-#Region "Event"
-  ''' <summary>
-  ''' This event hides the base SendMessage. Messages raised in this class reach only handlers
-  ''' attached through this type.
-  ''' </summary>
-  Public Event SendMessage(ByVal sender As Object, ByVal S As String)
-
-#End Region
 #Region "Properties"
   Public Overrides Property AxisType() As EAxisType
     Get
@@ -383,7 +372,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
           ' A log or dB scale needs Min > 0. Otherwise the type is left unchanged and only a
           ' message is sent.
           If Min <= 0 Then
-            RaiseEvent SendMessage(Me, "In Logaritmic Scales Minimum value must be grater than 0")
+            RaiseMessage("In Logaritmic Scales Minimum value must be grater than 0")
             Exit Property
           End If
         End If

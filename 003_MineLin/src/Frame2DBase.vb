@@ -83,6 +83,13 @@ Partial Public MustInherit Class Frame2DBase
     Public MustOverride Function GetPreviewImage(ByVal Id As Integer) As System.Drawing.Image Implements IGetBitmap.GetPreviewImage
     Public MustOverride Function GetPreviewImage(ByVal ImageSize As System.Drawing.Size) As System.Drawing.Image Implements IGetBitmap.GetPreviewImage
     Public Event SendMessage(ByVal sender As Object, ByVal S As String) Implements IisComunicable.SendMessage
+
+    ''' <summary>
+    ''' Forwards calculator messages with this frame as the sender.
+    ''' </summary>
+    Protected Sub RaiseMessage(ByVal sender As Object, ByVal s As String)
+        RaiseEvent SendMessage(Me, s)
+    End Sub
     Public MustOverride Property FrameRectangle() As Rectangle Implements IFrameArea.FrameRectangle
     Public MustOverride Property DrawingRectangle() As Rectangle Implements IFrameArea.DrawingRectangle
     Public MustOverride Property AutoScale() As Boolean Implements IAutoScalable.AutoScale

@@ -11,9 +11,6 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
     Public intUsedScaleX As BVScaleDiscrete
     Public intUsedScaleY As BVScale
 
-    Event OnGraphChange(ByVal sender As Object, ByVal e As EventArgs)
-    Event SendMessage(ByVal sender As Object, ByVal S As String)
-
 #Region " Properties - Propiedades "
 
     ReadOnly Property FrameCalcX() As IFrameAxisXY Implements IFrameXY.FrameCalcX
@@ -205,10 +202,8 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
         Me.intZoomPreviousRect = New RectangleF(Me.intFrameCalcX.Min, Me.intFrameCalcY.Min, Me.intFrameCalcX.GetDY, Me.intFrameCalcY.GetDY)
         If Rect.Left < Rect.Right Then : Me.intFrameCalcX.Reset(Rect.Left, Rect.Right)
         Else : Me.intFrameCalcX.Reset(Rect.Right, Rect.Left) : End If
-        ' In both branches the larger Y bound is passed to Reset first, while X always gets the
-        ' smaller bound first.
-        If Rect.Top < Rect.Bottom Then : Me.intFrameCalcY.Reset(Rect.Bottom, Rect.Top)
-        Else : Me.intFrameCalcY.Reset(Rect.Top, Rect.Bottom) : End If
+        If Rect.Top < Rect.Bottom Then : Me.intFrameCalcY.Reset(Rect.Top, Rect.Bottom)
+        Else : Me.intFrameCalcY.Reset(Rect.Bottom, Rect.Top) : End If
         Me.wasRedrawed = False
     End Sub
 
@@ -427,9 +422,17 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
                 Me.CreateGraph()
             End If
         ElseIf Not (Me.intCurrentGraph.Id = GraphId) Then
-            Me.intCurrentGraph = CType(Me.intArrGraphs.Item(GraphId), GraphOfVisor2D)
+            Me.intCurrentGraph = Me.GraphById(GraphId)
         End If
     End Sub
+
+    ''' <summary>
+    ''' The graph with this Id, whatever key it is stored under (the visor keys its graphs by
+    ''' storage id), or Nothing.
+    ''' </summary>
+    Protected Function GraphById(ByVal GraphId As Integer) As GraphOfVisor2D
+        Return Me.intArrGraphs.Values.Cast(Of GraphOfVisor2D)().FirstOrDefault(Function(g) g.Id = GraphId)
+    End Function
 
     ''' <summary>
     ''' The scales are stored on the frame, not on the graph.
@@ -439,7 +442,7 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
             Me.intCurrentGraph = CType(Me.intArrGraphs.Item(GraphId), GraphOfVisor2D)
             Me.intUsedScaleX = ScaleX
             Me.intUsedScaleY = ScaleY
-            Me.intArrGraphs.Add(Me.intCurrentGraph.Id, Me.intCurrentGraph)
+            Me.intArrGraphs.UpdateValue(Me.intCurrentGraph.Id, Me.intCurrentGraph)
             Return True
         End If
         Return False
@@ -453,9 +456,9 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
                 Me.intCurrentGraph = CType(Me.intArrGraphs.Item(GraphId), GraphOfVisor2D)
                 Me.intFrameCalcX.Reset(Me.intCurrentGraph.ScaleX.Min, Me.intCurrentGraph.ScaleX.Max)
                 Me.intFrameCalcY.Reset(Me.intCurrentGraph.ScaleY.Min, Me.intCurrentGraph.ScaleY.Max)
-                Me.intZoomInitialRect.Y = Me.intFrameCalcY.Max
+                Me.intZoomInitialRect.Y = Me.intFrameCalcY.Min
                 Me.intZoomInitialRect.Height = Me.intFrameCalcY.GetDY
-                Me.intZoomInitialRect.X = Me.intFrameCalcX.Max
+                Me.intZoomInitialRect.X = Me.intFrameCalcX.Min
                 Me.intZoomInitialRect.Width = Me.intFrameCalcX.GetDY
             Else
                 Debugger.Break()
@@ -465,7 +468,7 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
 
     Public Sub UpdateGraphScale()
         Me.intFrameCalcY.Reset(Me.intCurrentGraph.ScaleY.Min, Me.intCurrentGraph.ScaleY.Max)
-        Me.intZoomInitialRect.Y = Me.intFrameCalcY.Max
+        Me.intZoomInitialRect.Y = Me.intFrameCalcY.Min
         Me.intZoomInitialRect.Height = Me.intFrameCalcY.GetDY
     End Sub
 
@@ -569,9 +572,6 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
         End If
     End Sub
 
-    Event OnRenderControlMouseDown(ByVal sender As Object, ByVal e As MouseEventArgs)
-    Event OnRenderControlMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs)
-    Event OnRenderControlMouseUp(ByVal sender As Object, ByVal e As MouseEventArgs)
 
 
 #End Region
@@ -814,24 +814,14 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
     End Function
 
     ''' <summary>
-    ''' The used scales are replaced by the saved clones afterwards. GUtil is pointed back at
-    ''' intGraph so later drawing goes to the frame bitmap.
+    ''' The whole frame, background, axes and graphs, redrawn and scaled to ImageSize.
     ''' </summary>
     Overrides Function GetPreviewImage(ByVal ImageSize As System.Drawing.Size) As System.Drawing.Image
-        Dim OldScaleX As BVScaleDiscrete = CType(Me.intUsedScaleX.Clone, BVScaleDiscrete)
-        Dim OldScaleY As BVScale = CType(Me.intUsedScaleY.Clone, BVScale)
-
-        Me.intUsedScaleX.ScreenMax = ImageSize.Width
-        Me.intUsedScaleY.ScreenMax = ImageSize.Height
+        Me.Redraw()
         Dim bmp As New System.Drawing.Bitmap(ImageSize.Width, ImageSize.Height)
-        Dim G As Graphics = System.Drawing.Graphics.FromImage(bmp)
-
-        Me.GUtil.Graph = G
-        Me.Refresh()
-        Me.GUtil.Graph = Me.intGraph
-
-        Me.intUsedScaleX = OldScaleX
-        Me.intUsedScaleY = OldScaleY
+        Using G As Graphics = System.Drawing.Graphics.FromImage(bmp)
+            G.DrawImage(Me.BmpValues, New Rectangle(0, 0, ImageSize.Width, ImageSize.Height), Me.RectWorld, GraphicsUnit.Pixel)
+        End Using
         Return bmp
     End Function
 
@@ -847,14 +837,14 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
         Dim ArrP() As PointF
         If Me.EngineState = EEngineState.EReady Or Me.EngineState = EEngineState.EWaitingForData Then
             'Si Esta lista o Esperando datos
-            If Me.intArrGraphs.Contains(GraphId) Then
+            If Me.GraphById(GraphId) IsNot Nothing Then
                 'Si contiene la Grafica Seleccionada
                 Me.EngineState = EEngineState.EBusy
                 Me.intGraph.Clear(Me.BVArrayColor(BV2DColors.CImageBack))
                 Me.intFrameCalcX.Draw()
                 Me.intFrameCalcY.Draw()
                 If Not Me.intCurrentGraph.Id = GraphId Then
-                    Me.intCurrentGraph = CType(Me.intArrGraphs.Item(GraphId), GraphOfVisor2D)
+                    Me.intCurrentGraph = Me.GraphById(GraphId)
                 End If
                 Me.PenValue = Me.intCurrentGraph.intPen
 
@@ -907,13 +897,6 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
 #End Region
 
 #Region " Events and Interaction with the user - Eventos e Interaccion con el usuario "
-
-    ''' <summary>
-    ''' Forwards calculator messages with this frame as the sender.
-    ''' </summary>
-    Protected Sub RaiseMessage(ByVal sender As Object, ByVal s As String)
-        RaiseEvent SendMessage(Me, s)
-    End Sub
 
     ''' <summary>
     ''' Only flags are set here; the resize work waits for the next Paint.

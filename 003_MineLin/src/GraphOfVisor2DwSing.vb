@@ -5,7 +5,6 @@
 Public Class GraphOfVisor2DwSing
     Inherits GraphOfVisor2D
     Implements IGraphOfVisorComplex
-    Public Event SendMessage(ByVal sender As Object, ByVal S As String)
     Public ArraySings As New BVArrayList
     Public Sub New(ByVal FrameId As Integer, ByVal UsedPen As System.Drawing.Pen, ByVal TypeOfComplexValue As SubGraphType)
         MyBase.New(FrameId, UsedPen, TypeOfComplexValue)

@@ -128,7 +128,7 @@ Public Class Visor2DMultiGraph
 
     Public ReadOnly Property FrameCount()
         Get
-            Return intFrameN.Count
+            Return ArrFrames.Count
         End Get
     End Property
 
@@ -340,13 +340,17 @@ Public Class Visor2DMultiGraph
 
         Dim Graph As GraphOfVisor2D
 
-        Graph = intFrameN.ArrGraphs.GetValue(IdGraph)
+        Graph = FindGraph(IdGraph)
         If Graph IsNot Nothing Then
 
             With Graph
                 intStorage2d = Graph.ObjStorage
                 RemoveHandler intStorage2d.OnDataChanged, AddressOf Me.StorageChanged
             End With
+            CType(ArrFrames(Graph.FrameId), IFrameOfVisor).ArrGraphs.Remove(intStorage2d.Id)
+            HshTblIDSto2IdFrm.Remove(intStorage2d.Id)
+            HshTblIdGrp2IdFrm.Remove(IdGraph)
+            If Graph Is intGraphN Then intGraphN = Nothing
 
             Return True
         Else
@@ -362,7 +366,11 @@ Public Class Visor2DMultiGraph
         If ArrFrames.Count > 1 Then
             If ArrFrames.Contains(IdFrame) Then
                 ClearFrame(IdFrame)
-                intFrameN.ArrGraphs.Remove(IdFrame)
+                ArrFrames.Remove(IdFrame)
+                ' Another frame becomes current and the rest share the control again.
+                GetFirstFrame(False)
+                intGraphN = Nothing
+                Resize()
                 Return True
             Else
                 Return False
@@ -376,18 +384,22 @@ Public Class Visor2DMultiGraph
     Public Sub ClearFrame(ByVal IdFrame As Integer)
         Debugger.Break()
         Dim Graph As GraphOfVisor2D
-        For i As Integer = 0 To intFrameN.ArrGraphs.Count - 1
-            Graph = intFrameN.ArrGraphs(i)
-
-            If Graph.FrameId = IdFrame Then
-                With Graph
-                    intStorage2d = Graph.ObjStorage
-                    RemoveHandler intStorage2d.OnDataChanged, AddressOf Me.StorageChanged
-                End With
-
-                intFrameN.ArrGraphs.Remove(i)
-            End If
-        Next i
+        If Not ArrFrames.Contains(IdFrame) Then
+            RaiseEvent SendMessage(Me, "Unknown Frame")
+            Exit Sub
+        End If
+        Dim Frame As IFrameOfVisor = ArrFrames(IdFrame)
+        For Each Graph In Frame.ArrGraphs.Values.Cast(Of GraphOfVisor2D)().ToArray()
+            With Graph
+                intStorage2d = Graph.ObjStorage
+                RemoveHandler intStorage2d.OnDataChanged, AddressOf Me.StorageChanged
+            End With
+            HshTblIDSto2IdFrm.Remove(intStorage2d.Id)
+            HshTblIdGrp2IdFrm.Remove(Graph.Id)
+            If Graph Is intGraphN Then intGraphN = Nothing
+        Next
+        Frame.ArrGraphs.Clear()
+        Frame.Redraw()
     End Sub
 
     ''' <summary>
@@ -424,10 +436,10 @@ Public Class Visor2DMultiGraph
             ' Valid numbers are 0 to Count - 1 for an existing frame, and Count for a new one
             ' when CreateIfNecesary is set. Anything else sends a message and keeps the
             ' current frame.
-            If FrameNumber < intFrameN.Count And FrameNumber >= 0 Then
+            If ArrFrames.Contains(FrameNumber) Then
                 intFrameN = ArrFrames(FrameNumber)
 
-            ElseIf FrameNumber < intFrameN.Count + 1 Then
+            ElseIf FrameNumber = intFrameN.Count Then
 
                 If CreateIfNecesary Then
                     CreateNewFrame()
@@ -442,7 +454,7 @@ Public Class Visor2DMultiGraph
         Else
             Return intFrameN
         End If
-
+        Return intFrameN
     End Function
 
     Protected Function GetFirstFrame(ByVal CreateIfNecesary As Boolean) As IFrameOfVisor
@@ -496,14 +508,23 @@ Public Class Visor2DMultiGraph
         Dim found As Boolean
 
         If HshTblIdGrp2IdFrm.ContainsKey(GraphId) Then
-            auxFrame = ArrFrames(HshTblIDSto2IdFrm(GraphId))
-            intGraphN = auxFrame.ArrGraphs(GraphId)
+            auxFrame = ArrFrames(HshTblIdGrp2IdFrm(GraphId))
+            intGraphN = FindGraph(GraphId)
             found = True
         Else
             found = False
         End If
 
         Return found
+    End Function
+
+    ''' <summary>
+    ''' The graph with this Id in any frame (frames key their graphs by storage id), or Nothing.
+    ''' </summary>
+    Protected Function FindGraph(ByVal GraphId As Integer) As GraphOfVisor2D
+        If Not HshTblIdGrp2IdFrm.ContainsKey(GraphId) Then Return Nothing
+        Dim Frame As IFrameOfVisor = ArrFrames(HshTblIdGrp2IdFrm(GraphId))
+        Return Frame.ArrGraphs.Values.Cast(Of GraphOfVisor2D)().FirstOrDefault(Function(g) g.Id = GraphId)
     End Function
 
 #Region "Add"
@@ -520,6 +541,9 @@ Public Class Visor2DMultiGraph
         If HshTblIDSto2IdFrm.ContainsKey(InputStorage.Id) Then
             Return False
         Else
+            ' This visor's frame ids in creation order, and where the current frame stands.
+            Dim Ids() As Integer = ArrFrames.Keys.Cast(Of Integer)().OrderBy(Function(k) k).ToArray()
+            Dim Pos As Integer = Array.IndexOf(Ids, intFrameN.Id)
             ' When the current graph already owns a storage, a fresh graph is made. The Add
             ' below then binds the new storage to it instead of replacing the existing one.
             If Frame = FramePos.Current Then
@@ -528,9 +552,9 @@ Public Class Visor2DMultiGraph
                         Me.CreateGraph()
                     End If
                 End If
-                Me.Add(InputStorage, ReScale)
+                Return Me.Add(InputStorage, ReScale)
             ElseIf Frame = FramePos.Last Then
-                Me.Add(InputStorage, intFrameN.Count - 1, ReScale)
+                Return Me.Add(InputStorage, Ids(Ids.Length - 1), ReScale)
             ElseIf Frame = FramePos.NewFrame Then
                 Me.CreateNewFrame()
                 If intGraphN IsNot Nothing Then
@@ -538,29 +562,24 @@ Public Class Visor2DMultiGraph
                         Me.CreateGraph()
                     End If
                 End If
-                Me.Add(InputStorage, ReScale)
+                Return Me.Add(InputStorage, ReScale)
             ElseIf Frame = FramePos.NextFrame Then
-                ' NextFrame adds only when the current frame is the last, PreviousFrame only
-                ' when it is the first. In every branch the function returns True once the id
-                ' is new.
-                If intFrameN.Id = intFrameN.Count - 1 Then
-                    If Me.InsertCiclyc Then
-                        Me.Add(InputStorage, FramePos.First, ReScale)
-                    Else
-                        Me.Add(InputStorage, intFrameN.Id, ReScale)
-                    End If
+                ' Past the last frame, a cyclic visor goes back to the first; otherwise the
+                ' current frame takes the graph. PreviousFrame mirrors this at the first frame.
+                If Pos = Ids.Length - 1 Then
+                    Return Me.Add(InputStorage, If(Me.InsertCiclyc, Ids(0), intFrameN.Id), ReScale)
+                Else
+                    Return Me.Add(InputStorage, Ids(Pos + 1), ReScale)
+                End If
+            ElseIf Frame = FramePos.PreviousFrame Then
+                If Pos = 0 Then
+                    Return Me.Add(InputStorage, If(Me.InsertCiclyc, Ids(Ids.Length - 1), intFrameN.Id), ReScale)
+                Else
+                    Return Me.Add(InputStorage, Ids(Pos - 1), ReScale)
                 End If
             Else
-                If intFrameN.Id = 0 Then
-                    If Me.InsertCiclyc Then
-                        Me.Add(InputStorage, intFrameN.Id, ReScale)
-                    Else
-                        Me.Add(InputStorage, FramePos.First, ReScale)
-                    End If
-                End If
+                Return Me.Add(InputStorage, Ids(0), ReScale)
             End If
-
-            Return True
         End If
     End Function
 
@@ -582,12 +601,15 @@ Public Class Visor2DMultiGraph
 
             Dim Identificable As Object = InputStorage
             If Identificable IsNot Nothing Then
-                If Me.VerifieGraphFrame(Identificable.Id, FrameNumber) = False Then
+                If Me.GetFrame(FrameNumber, True).Id <> FrameNumber Then
                     If ArrFrames.Count > 0 Then
                         Debugger.Break()
                     End If
                     Return A
                 End If
+                ' A fresh graph in a frame that has some, so no graph of another storage is
+                ' rebound; none in an empty frame, whose scales then start from this storage.
+                If intFrameN.ArrGraphs.Count = 0 Then intGraphN = Nothing Else Me.CreateGraph()
             Else
                 Debugger.Break()
                 RaiseEvent SendMessage(Me, "IIdentificable object nedded")
@@ -711,12 +733,13 @@ Public Class Visor2DMultiGraph
             If TypeOf intFrameN Is Frame2DComplexPlain Then
                 Debugger.Break()
             End If
-            Me.ConstructArrayPoints(intGraphN, InputStorage.ScaleX)
 
 
             ' Graphs inside a frame are keyed by storage id; StorageChanged and
             ' UpdatePointsArrays look them up by that key.
             intFrameN.ArrGraphs.Add(InputStorage.Id, intGraphN)
+            ' The ranges may have grown, so every graph of the frame is placed again.
+            Me.UpdatePointsArrays()
 
 
             HshTblIDSto2IdFrm.UpdateValue(InputStorage.Id, intFrameN.Id, True)
@@ -886,12 +909,13 @@ Public Class Visor2DMultiGraph
 
         Dim A(ArrFrames.Count - 1) As IFrameOfVisor
         ArrFrames.Values.CopyTo(A, 0)
+        Dim Current As IFrameOfVisor = intFrameN
         For i As Integer = 0 To A.GetUpperBound(0)
-            ' The loop leaves intFrameN on the last frame in ArrFrames' value order. After
-            ' Redraw, that frame is current, not the one selected before.
+            ' Every frame is drawn in turn; the frame selected before stays current.
             intFrameN = A(i)
             intFrameN.Redraw()
         Next i
+        intFrameN = Current
 
         objRender.Refresh()
 
@@ -906,10 +930,12 @@ Public Class Visor2DMultiGraph
 
         Dim A(ArrFrames.Count - 1) As IFrameOfVisor
         ArrFrames.Values.CopyTo(A, 0)
+        Dim Current As IFrameOfVisor = intFrameN
         For i As Integer = 0 To A.GetUpperBound(0)
             intFrameN = A(i)
             Me.intGraph.DrawImage(CType(intFrameN, IGetBitmap).GetPreviewImage(), 0, 0)
         Next i
+        intFrameN = Current
 
         objRender.Refresh()
     End Sub
@@ -1211,6 +1237,8 @@ Public Class Visor2DMultiGraph
 
     Protected Sub Resize()
         Dim lRectAUX As System.Drawing.Rectangle
+        ' Each frame is visited in turn; the frame selected before stays current.
+        Dim Current As IFrameOfVisor = intFrameN
         ' The bitmap and its Graphics are recreated only after On_ControlResize flagged a
         ' resize; wasResized is cleared at the end.
         If Me.wasResized Then
@@ -1265,6 +1293,7 @@ Public Class Visor2DMultiGraph
         End If
 
         wasResized = False
+        intFrameN = Current
 
     End Sub
 
