@@ -82,15 +82,15 @@ Public Class LaplaceSystemCalc
 #Region "Métodos Públicos"
 
     ''' <summary>
-    ''' A point is matched only when its real and imaginary parts are exactly equal, with no
-    ''' tolerance. The loop stops at the first match, and the event is raised whether or not
+    ''' A point is matched only when it is of the same type (pole or zero) and its real and
+    ''' imaginary parts are exactly equal, with no tolerance. The loop stops at the first match, and the event is raised whether or not
     ''' anything is appended.
     ''' </summary>
     Public Sub Add(ByVal SingValue As Singularity)
         Dim ArrayOfSing(ArrSing.Count - 1) As Singularity
         ArrSing.CopyTo(ArrayOfSing)
         For sing As Integer = 0 To ArrSing.Count - 1 ' Transversse all Sing
-            If ArrayOfSing(sing).Real = SingValue.Real And ArrayOfSing(sing).Imaginary = SingValue.Imaginary Then
+            If ArrayOfSing(sing).SingularitieType = SingValue.SingularitieType And ArrayOfSing(sing).Real = SingValue.Real And ArrayOfSing(sing).Imaginary = SingValue.Imaginary Then
                 ArrayOfSing(sing).Order += 1 'We Add a 1 to Order Propertie.
                 RaiseEvent OnEcuationChanged(Me, New EventArgs)
                 Exit Sub ' Submit Sing and exit of Sub.
@@ -137,9 +137,10 @@ Public Class LaplaceSystemCalc
 
 #Region "calculators"
     ''' <summary>
-    ''' Multiplies the distance s - z for every zero and divides by s - p for every pole, in
-    ''' polar form: moduli multiply or divide, angles add or subtract. Example: one zero at -1,
-    ''' one pole at -2, s = 0 gives 1 / 2 = 0.5 at angle 0.
+    ''' Multiplies the distance s - z for every zero and divides by s - p for every pole, each
+    ''' raised to its order, in polar form: moduli multiply or divide, angles add or subtract.
+    ''' The result is scaled by K. Example: one zero at -1, one pole at -2, s = 0 gives
+    ''' 1 / 2 = 0.5 at angle 0.
     ''' </summary>
     Public Function Calc(ByVal S As MineLin.ComplexUndefinied) As MineLin.ComplexUndefinied Implements MineLin.ICalcU.Calc
         ' Gz ^ -1 * ... This point aproximate to 1 (0ยบ to W=0 )
@@ -163,21 +164,23 @@ Public Class LaplaceSystemCalc
 
             ' Along this example, we need to ponder every angle, those values are when we read them, Angulo = 0
             If objSing.SingularitieType = SingType.Zero Then
-                objComSum.Modulo *= obComp.Modulo
-                objComSum.Angulo += obComp.Angulo
+                objComSum.Modulo *= CSng(obComp.Modulo ^ objSing.Order)
+                objComSum.Angulo += obComp.Angulo * objSing.Order
             Else
                 ' When s lies exactly on a pole, the division is skipped. The modulo is
                 ' replaced by 1e30, dropping the factors gathered so far, and later factors
                 ' still scale it.
                 If obComp.Modulo <> 0 Then
-                    objComSum.Modulo /= obComp.Modulo
+                    objComSum.Modulo /= CSng(obComp.Modulo ^ objSing.Order)
                 Else
                     objComSum.Modulo = 1.0E+30F 'We aproximate this to 1 and also we do not devide by zero
                 End If
-                objComSum.Angulo -= obComp.Angulo
+                objComSum.Angulo -= obComp.Angulo * objSing.Order
             End If
 
         Next
+        objComSum.Modulo *= ctek.modulo
+        objComSum.Angulo += ctek.angulo
 
         ' Written through the polar setter of the return value, which stores it in that
         ' value's current form.

@@ -132,8 +132,7 @@ Public Class Singularity
         intK = New ComplexUndefinied(0, 0)
     End Sub
     Public Function Clone() As Object Implements System.ICloneable.Clone
-        ' K is not passed, so the clone gets K = 0 + 0i. IsPole comes from the numeric value
-        ' of SingularitieType.
-        Return New Singularity(Me.intSingValue, Me.intOrder, CBool(SingularitieType))
+        ' K is not passed, so the clone gets K = 0 + 0i.
+        Return New Singularity(Me.intSingValue, Me.intOrder, SingularitieType = SingType.Polo)
     End Function
 End Class

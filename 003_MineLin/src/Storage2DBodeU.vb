@@ -242,12 +242,12 @@ Public Class Storage2DBodeU
 
         dY = intScaleX.GetDiscreteDY
 
-        ' Real and imaginary views keep the binomial result. Other views track modulus and angle
-        ' on the scales.
+        ' H is taken at s = jw. Real and imaginary views keep the binomial result. Other views
+        ' track modulus and angle on the scales.
         If TypeOfSubGraph = SubGraphType.TReal Or TypeOfSubGraph = SubGraphType.TImag Then
             For i = 0 To intNumberOfPoints
                 ArrayX(i).real = dY * i + intLocalMin
-                ArrayValue(i).binomical = objConstelation.Calc(ArrayX(i).binomical)
+                ArrayValue(i).binomical = objConstelation.Calc(New ComplexBinomical(0, ArrayX(i).real))
                 intScaleReal.StorageMax(ArrayValue(i).real)
                 intScaleImag.StorageMax(ArrayValue(i).imaginario)
             Next
@@ -255,7 +255,7 @@ Public Class Storage2DBodeU
             For i = 0 To intNumberOfPoints
                 ArrayX(i).real = dY * i + intLocalMin
                 ArrayValue(i).ConvertTo(ETypeOfComplex.Polar, True)
-                ArrayValue(i).binomical = objConstelation.Calc(ArrayX(i).binomical)
+                ArrayValue(i).binomical = objConstelation.Calc(New ComplexBinomical(0, ArrayX(i).real))
                 intScaleReal.StorageMax(ArrayValue(i).modulo)
                 intScaleImag.StorageMax(ArrayValue(i).angulo)
             Next i
@@ -280,14 +280,14 @@ Public Class Storage2DBodeU
             ' whenever the point count changes.
             For i = 0 To ArrayX.GetUpperBound(0)
                 ArrayX(i).real = intLocalMin * Math.Pow(10, (dY * i))
-                ArrayValue(i).binomical = objConstelation.Calc(ArrayX(i).binomical)
+                ArrayValue(i).binomical = objConstelation.Calc(New ComplexBinomical(0, ArrayX(i).real))
                 intScaleReal.StorageMax(ArrayValue(i).real)
                 intScaleImag.StorageMax(ArrayValue(i).imaginario)
             Next
         Else
             For i = 0 To ArrayX.GetUpperBound(0)
                 ArrayX(i).real = intLocalMin * Math.Pow(10, (dY * i))
-                ArrayValue(i).binomical = objConstelation.Calc(ArrayX(i).binomical)
+                ArrayValue(i).binomical = objConstelation.Calc(New ComplexBinomical(0, ArrayX(i).real))
                 intScaleReal.StorageMax(ArrayValue(i).modulo)
                 intScaleImag.StorageMax(ArrayValue(i).angulo)
             Next i

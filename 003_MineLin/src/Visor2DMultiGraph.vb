@@ -711,6 +711,11 @@ Public Class Visor2DMultiGraph
             ElseIf TypeOf InputStorage Is IStorage2DUnd Then
             End If
 
+            ' Graphs inside a frame are keyed by storage id; StorageChanged and
+            ' UpdatePointsArrays look them up by that key. The graph is in its frame before the
+            ' ranges are set, so the frame sees all it holds.
+            intFrameN.ArrGraphs.Add(InputStorage.Id, intGraphN)
+
             Me.IfAutoShow()
 
             If TypeOf intFrameN Is IFrameXY Then
@@ -734,10 +739,6 @@ Public Class Visor2DMultiGraph
                 Debugger.Break()
             End If
 
-
-            ' Graphs inside a frame are keyed by storage id; StorageChanged and
-            ' UpdatePointsArrays look them up by that key.
-            intFrameN.ArrGraphs.Add(InputStorage.Id, intGraphN)
             ' The ranges may have grown, so every graph of the frame is placed again.
             Me.UpdatePointsArrays()
 
@@ -1306,7 +1307,7 @@ Public Class Visor2DMultiGraph
     End Function
 
     Public Function GetImage() As System.Drawing.Image
-        Return DirectCast(intFrameN, Frame2DXY).GetImage()
+        Return DirectCast(intFrameN, Frame2DXYBase).GetImage()
     End Function
 
     Public Function GetImage(ByVal ImageSize As System.Drawing.Size) As System.Drawing.Image
