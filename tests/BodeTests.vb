@@ -2,7 +2,7 @@
 Imports System.Numerics
 
 Public Class BodeTests
-    Inherits Plot2DTests
+    Inherits Visor2DFixture
 
     Private Shared Function Bode(ByVal ParamArray sings() As Singularity) As Storage2DBodeU
         Dim b As New Storage2DBodeU

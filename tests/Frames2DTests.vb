@@ -1,6 +1,6 @@
 ' L8: several graphs and frames; L9: zoom, axis types, scale, cursors; L10: images and clipboard.
 Public Class Frames2DTests
-    Inherits Plot2DTests
+    Inherits Visor2DFixture
 
     Private Function Storage(ByVal formula As String) As Storage2DParseU
         Return New Storage2DParseU With {.StrToParse = formula}

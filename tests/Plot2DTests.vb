@@ -1,5 +1,7 @@
 ' L7: y = f(x) on a Visor2DMultiGraph, as a caller builds it; the storage's rules.
-Public Class Plot2DTests
+
+''' <summary>A visor on a 640x480 panel, and the drawn points read back as data values.</summary>
+Public MustInherit Class Visor2DFixture
     Implements IDisposable
     Protected ReadOnly Panel As New Panel
     Protected ReadOnly V As Visor2DMultiGraph
@@ -26,6 +28,10 @@ Public Class Plot2DTests
             Assert.True(Math.Abs(f(p.X) - p.Y) < 0.02 * (1 + Math.Abs(f(p.X))), $"({p.X}, {p.Y}) is off the curve")
         Next
     End Sub
+End Class
+
+Public Class Plot2DTests
+    Inherits Visor2DFixture
 
     <Fact>
     Public Sub L7_ACallerPlotsYEqualsXSquaredWithAxes()

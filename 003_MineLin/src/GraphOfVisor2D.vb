@@ -89,7 +89,11 @@ Public Class GraphOfVisor2D
         End If
         If Real Then
             System.Diagnostics.Debugger.Break()
-            Dim V() As System.Drawing.PointF
+            ' Sample K lies at index K of ScaleX.
+            Dim V(s.GetUpperBound(0)) As System.Drawing.PointF
+            For K = 0 To s.GetUpperBound(0)
+                V(K) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(K), ScaleY.Calc(s(K)))
+            Next
             ArrayLines.UpdateValue(V, True)
         Else
             System.Diagnostics.Debugger.Break()
@@ -113,19 +117,18 @@ Public Class GraphOfVisor2D
         End If
     End Sub
     ''' <summary>
-    ''' Converts every stored Y of the real lines from OldScale's screen range to NewScale's. X
-    ''' values and ArrayLinesI are not touched.
+    ''' Moves every stored Y of the real lines from where OldScale put its value to where
+    ''' NewScale puts it. X values and ArrayLinesI are not touched.
     ''' </summary>
     Protected Sub UpdatePoints(ByVal OldScale As BVScale, ByVal NewScale As BVScale)
-        Dim Aux As New BVScale, I, K As Integer
-        Aux.Reset(OldScale.ScreenMin, OldScale.ScreenMax, NewScale.ScreenMin, NewScale.ScreenMax)
+        Dim I, K As Integer
         ' With no lines this is a zero-length array and the loop does nothing.
         Dim Temp(ArrayLines.Count - 1) As Array
         ArrayLines.CopyTo(Temp)
         For K = 0 To Temp.GetUpperBound(0)
             Dim v() As PointF = CType(Temp(K), PointF())
             For I = 0 To v.GetUpperBound(0)
-                v(I).Y = Aux.Calc(v(I).Y)
+                v(I).Y = NewScale.Calc(OldScale.CalcInv(v(I).Y))
             Next
         Next
         ArrayLines.UpdateValue(CType(Temp, Array))

@@ -1,24 +1,33 @@
 ''' <summary>
-''' A series fed one value at a time. It fills a window of WindowSize + 1 points and then starts
-''' over at X index 0.
+''' A series fed one value at a time. It keeps a window of the last WindowSize samples: once the
+''' window is full, each new sample pushes the oldest one out and the others move one place left.
 ''' </summary>
 Public Class GraphOfVisor2DSerial
     Inherits GraphOfVisor2D
+    Implements IGraphOfVisorSerial
 
     Private intSerialState As SerialState
     Private Buffer() As Single
     Protected intWindowSize As Integer
+    Protected intSampleCount As Integer
 
-    Public Property WindowSize() As Integer
+    Public Property WindowSize() As Integer Implements IGraphOfVisorSerial.WindowSize
         Get
             Return intWindowSize
         End Get
         Set(ByVal Value As Integer)
             ' ScaleX may still be Nothing here. Its point count then has to be set when the scale
-            ' is assigned.
+            ' is assigned. Sample position j of the window lies at j on the X scale.
             intWindowSize = Value
-            If Not ScaleX Is Nothing Then ScaleX.NumberOfPoints = Value
+            If Not ScaleX Is Nothing Then ScaleX.NumberOfPoints = Value : ScaleX.Reset(0, Value - 1)
         End Set
+    End Property
+
+    ''' <summary>How many samples have been added in all; the window holds the last ones.</summary>
+    Public ReadOnly Property SampleCount() As Integer
+        Get
+            Return intSampleCount
+        End Get
     End Property
 
     Public Sub New(ByVal FrameId As Integer, ByVal UsedPen As System.Drawing.Pen, ByVal TypeOfComplexValue As SubGraphType)
@@ -36,24 +45,27 @@ Public Class GraphOfVisor2DSerial
             If ScaleYwasModified Then Me.UpdatePoints(ScaleYBack, ScaleY)
         End If
         Dim arr() As System.Drawing.PointF
+        intSampleCount += 1
         If Real Then
             If ArrayLines.Count > 0 Then
                 arr = CType(ArrayLines(Me.ArrayLines.Count - 1), System.Drawing.PointF())
-                ' Points are appended while the last index is below WindowSize. With WindowSize
-                ' 100 that means indices 0..100 (101 points), and the next value opens a fresh
-                ' one-point array.
-                If arr.GetUpperBound(0) < WindowSize Then
+                ' Points are appended while the window holds fewer than WindowSize. A full window
+                ' drops its oldest point and moves the others one place left.
+                If arr.GetUpperBound(0) < WindowSize - 1 Then
                     ReDim Preserve arr(arr.GetUpperBound(0) + 1)
-                    arr(arr.GetUpperBound(0)) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(arr.GetUpperBound(0)), ScaleY.Calc(s))
                 Else
-                    ReDim arr(0)
-                    arr(0) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(0), ScaleY.Calc(s))
+                    Array.Copy(arr, 1, arr, 0, arr.GetUpperBound(0))
+                    For j As Integer = 0 To arr.GetUpperBound(0) - 1
+                        arr(j).X = ScaleX.GetIndependentVarScaled(j)
+                    Next
                 End If
+                arr(arr.GetUpperBound(0)) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(arr.GetUpperBound(0)), ScaleY.Calc(s))
+                ArrayLines(ArrayLines.Count - 1) = arr
             Else
                 ReDim arr(0)
                 arr(0) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(0), ScaleY.Calc(s))
+                ArrayLines.Add(arr)
             End If
-            ArrayLines.UpdateValue(arr, True)
         Else
             System.Diagnostics.Debugger.Break()
             If ArrayLines.Count > 0 Then
@@ -67,7 +79,7 @@ Public Class GraphOfVisor2DSerial
             End If
         End If
     End Sub
-    Public Overloads Sub Add(ByVal s As Single, ByVal Real As Boolean)
+    Public Overloads Sub Add(ByVal s As Single, ByVal Real As Boolean) Implements IGraphOfVisorSerial.Add
         ' Guards against reentrant calls. A value that arrives while busy is queued after the
         ' placeholder slot Buffer(0).
         If intSerialState = SerialState.Busy Then
@@ -82,12 +94,21 @@ Public Class GraphOfVisor2DSerial
                 ' replay go to a new buffer. The loop runs until nothing more has been queued.
                 temp = CType(Buffer.Clone, Single())
                 ReDim Buffer(0)
-                Me.Add(temp, Real)
+                Me.Add(temp.Skip(1).ToArray(), Real)
             End While
             intSerialState = SerialState.Ready
         End If
     End Sub
-    Public Overloads Sub Add(ByVal p As System.Drawing.PointF, ByVal Real As Boolean)
+    ''' <summary>
+    ''' Samples in a row, as if each came alone.
+    ''' </summary>
+    Public Overloads Overrides Sub Add(ByVal s() As Single, ByVal Real As Boolean)
+        For Each v As Single In s
+            AddSerial(v, Real)
+        Next
+    End Sub
+
+    Public Overloads Sub Add(ByVal p As System.Drawing.PointF, ByVal Real As Boolean) Implements IGraphOfVisorSerial.Add
         If ScaleUsage = EGraphCreation.InternalScale Then
             ScaleY.StorageMax(p.Y)
             ScaleX.StorageMax(p.X)

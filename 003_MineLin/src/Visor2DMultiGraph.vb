@@ -860,8 +860,19 @@ Public Class Visor2DMultiGraph
             intGraphN = New GraphOfVisor2DwSing(intFrameN.Id, PenValue, SubGraphType.TReal)
             intGraphN.intPen = PenValue.Clone
         ElseIf GraphType = Visor2DMultiGraph.TypeOfGraph.SerialInput Then
-            intGraphN = New GraphOfVisor2DSerial(intFrameN.Id, PenValue, SubGraphType.TReal)
+            Dim Serial As New GraphOfVisor2DSerial(intFrameN.Id, PenValue, SubGraphType.TReal)
+            intGraphN = Serial
             intGraphN.intPen = PenValue.Clone
+            ' The samples are placed with the frame's own scales, and the graph, which has no
+            ' storage, is kept in its frame under its own id.
+            With DirectCast(intFrameN, IFrameXY)
+                Serial.ScaleX = .UsedScaleX
+                Serial.ScaleY = .UsedScaleY
+            End With
+            Serial.ScaleUsage = GraphOfVisor2D.EGraphCreation.InternalScale
+            Serial.WindowSize = Serial.WindowSize
+            intFrameN.ArrGraphs.Add(Serial.Id, Serial)
+            intEngineState = EEngineState.EReady
         Else
             Me.CreateGraph()
         End If
@@ -1223,6 +1234,8 @@ Public Class Visor2DMultiGraph
             For i As Integer = 0 To AUXGRAPH.GetUpperBound(0)
                 ObjGraph = AUXGRAPH(i)
                 objStorage = ObjGraph.ObjStorage
+                ' A serial graph has no storage and places its own samples.
+                If objStorage Is Nothing Then Continue For
 
                 ObjGraph.ArrayLines.Clear()
                 ObjGraph.ArrayLinesI.Clear()
