@@ -35,8 +35,10 @@ Public Class BodeTests
         Dim h = 1 / (New Complex(1, s.Item1))
         Assert.Equal(h.Magnitude, s.Item2.modulo, 3)
         AllOnCurve(Curve(V.CurrentGraph), Function(w) 1 / Math.Sqrt(1 + w * w))
+        Assert.Equal(GraphShow.Real, V.CurrentGraph.Show)
         b.SubGraphMode = SubGraphType.TAngle
         Assert.Equal(Phase(h), At(b, 1).Item2.angulo, 3)
+        Assert.Equal(GraphShow.Imaginary, V.CurrentGraph.Show)
 
         Dim b2 = Bode(New Singularity(-2, 0, 2, True))
         b2.Constelation.K = New ComplexUndefinied(4, 0)

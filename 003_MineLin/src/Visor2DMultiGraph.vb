@@ -695,6 +695,7 @@ Public Class Visor2DMultiGraph
                 End If
             End If
 
+            intGraphN.TypeOfSubGraph = InputStorage.SubGraphMode
             If TypeOf InputStorage Is IStorageSing Then
                 If TypeOf intGraphN Is GraphOfVisor2DwSing Then
                     With intGraphN
@@ -959,15 +960,22 @@ Public Class Visor2DMultiGraph
     ''' </summary>
     Private Sub IfAutoShow()
         If intGraphN.AutoShow Then
-            If Not intFrameN.UsedScaleR.GetDY = 0 Or Not intFrameN.UsedScaleR.Offset = 0 Then
+            ' The modulus view shows the modulus line alone, the angle view the angle line alone.
+            If intGraphN.TypeOfSubGraph = SubGraphType.TModule Then
                 intGraphN.Show = GraphShow.Real
-            End If
+            ElseIf intGraphN.TypeOfSubGraph = SubGraphType.TAngle Then
+                intGraphN.Show = GraphShow.Imaginary
+            Else
+                If Not intFrameN.UsedScaleR.GetDY = 0 Or Not intFrameN.UsedScaleR.Offset = 0 Then
+                    intGraphN.Show = GraphShow.Real
+                End If
 
-            If Not intFrameN.UsedScaleI.GetDY = 0 Or Not intFrameN.UsedScaleI.Offset = 0 Then
-                If intGraphN.Show = GraphShow.Real Then
-                    intGraphN.Show = GraphShow.Both
-                Else
-                    intGraphN.Show = GraphShow.Imaginary
+                If Not intFrameN.UsedScaleI.GetDY = 0 Or Not intFrameN.UsedScaleI.Offset = 0 Then
+                    If intGraphN.Show = GraphShow.Real Then
+                        intGraphN.Show = GraphShow.Both
+                    Else
+                        intGraphN.Show = GraphShow.Imaginary
+                    End If
                 End If
             End If
         End If
