@@ -106,11 +106,13 @@ Public Class Storage2DBodeU
             Return TypeOfSubGraph
         End Get
         Set(ByVal Value As SubGraphType)
-            ' Setting the same mode again is a no-op. A different mode converts the stored values
-            ' instead of marking them stale.
+            ' Setting the same mode again is a no-op. The scales follow the view, so a different
+            ' mode takes the samples again and tells the listeners.
             If TypeOfSubGraph <> Value Then
                 TypeOfSubGraph = Value
                 ConvertTo()
+                intDataChanged = True
+                RaiseEvent OnDataChanged(Me, New System.EventArgs)
             End If
         End Set
     End Property
