@@ -47,7 +47,10 @@ Public Class ProgramTests
 
     <Fact>
     Public Sub P2_ABadFormulaShowsItsParseErrorAndStaysOutOfTheHistory()
+        Dim before = Height(Visor(frm), 12, 34)
         Enter("sin(z")
+        Assert.Equal(before, Height(Visor(frm), 12, 34))
+        Assert.True(frm.ChkAutoScale.Checked)
         Assert.StartsWith("Error ", frm.SttsBrMain.Panels(0).Text)
         Assert.Equal("Error " & [Enum].GetName(GetType(TypeOfParseError), Storage(frm).ParseResult), frm.SttsBrMain.Panels(0).Text)
         Assert.DoesNotContain("sin(z", frm.CboString2Parse.Items.Cast(Of String)())

@@ -257,6 +257,8 @@ Public Class D3DVisor3DU
         ' sender must be a Storage3DParseU; any other type makes CType throw.
         SU = CType(CType(sender, IStorage3DUnd), Storage3DParseU)
         If Not SU Is Nothing Then
+            ' A formula that does not parse leaves the last surface and its scale as they were.
+            If SU.ParseResult <> TypeOfParseError.ParseOk Then Exit Sub
             If blnResetOldScale Then SU.Reset()
             points = SU.DataArray
             blnExternalDataChanged = True
