@@ -2,13 +2,7 @@
 Imports System.Numerics
 
 Public Class DemoTests
-    Implements IDisposable
-    Private ReadOnly frm As BVFrm = StartLikeMain()
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        frm.Close()
-        frm.Dispose()
-    End Sub
+    Inherits WindowFixture
 
     Private Function Surface() As Single()
         Return Vertices(Visor(frm)).Select(Function(p) p.Y).ToArray()

@@ -10,28 +10,35 @@ Public Class MathTests
         Assert.True(Math.Abs(expected.Real - re) < 0.001 AndAlso Math.Abs(expected.Imaginary - im) < 0.001, $"{what}: expected {expected}, got ({re}, {im})")
     End Sub
 
-    <Fact>
-    Public Sub L2_ComplexFunctionsOf001MatchKnownValues()
-        Dim m As New B.BVMathFunctions
-        Dim fs As (String, Func(Of B.ComplexBinomical, B.ComplexBinomical), Func(Of Complex, Complex))() = {
-            ("sin", Function(z) m.ComplexSin(z), AddressOf Complex.Sin), ("cos", Function(z) m.ComplexCos(z), AddressOf Complex.Cos),
-            ("tan", Function(z) m.ComplexTan(z), AddressOf Complex.Tan)}
-        ' Angles run over 0..2*pi, so the inverse functions are checked by going back to z.
-        Dim inverses As (String, Func(Of B.ComplexBinomical, B.ComplexBinomical), Func(Of Complex, Complex))() = {
-            ("ln", Function(z) m.ComplexLn(z), AddressOf Complex.Exp), ("log", Function(z) m.ComplexLog10(z), Function(w) Complex.Pow(10, w)),
-            ("arctan", Function(z) m.ComplexArcTan(z), AddressOf Complex.Tan), ("sqr", Function(z) m.ComplexSqr(z), Function(w) w * w)}
+    ''' <summary>
+    ''' Each library function against System.Numerics: directly, or for the inverse functions by
+    ''' going back to z, since the library's angles run over 0..2*pi.
+    ''' </summary>
+    Private Shared Sub CheckFunctions(ByVal direct As (String, Func(Of Complex, Complex), Func(Of Complex, Complex))(), ByVal inverses As (String, Func(Of Complex, Complex), Func(Of Complex, Complex))())
         For Each z In Zs
-            Dim zb As New B.ComplexBinomical With {.Real = CSng(z.Real), .Imaginario = CSng(z.Imaginary)}
-            For Each f In fs
-                Dim r = f.Item2(zb)
-                Near(f.Item3(z), r.Real, r.Imaginario, f.Item1 & z.ToString())
+            For Each f In direct
+                Dim r = f.Item2(z)
+                Near(f.Item3(z), CSng(r.Real), CSng(r.Imaginary), f.Item1 & z.ToString())
             Next
             For Each f In inverses
-                Dim r = f.Item2(zb)
-                Dim back = f.Item3(New Complex(r.Real, r.Imaginario))
+                Dim back = f.Item3(f.Item2(z))
                 Near(z, CSng(back.Real), CSng(back.Imaginary), f.Item1 & z.ToString())
             Next
         Next
+    End Sub
+
+    <Fact>
+    Public Sub L2_ComplexFunctionsOf001MatchKnownValues()
+        Dim m As New B.BVMathFunctions
+        Dim lib1 = Function(f As Func(Of B.ComplexBinomical, B.ComplexBinomical)) New Func(Of Complex, Complex)(
+            Function(z)
+                Dim r = f(New B.ComplexBinomical With {.Real = CSng(z.Real), .Imaginario = CSng(z.Imaginary)})
+                Return New Complex(r.Real, r.Imaginario)
+            End Function)
+        CheckFunctions({("sin", lib1(Function(z) m.ComplexSin(z)), AddressOf Complex.Sin), ("cos", lib1(Function(z) m.ComplexCos(z)), AddressOf Complex.Cos),
+                        ("tan", lib1(Function(z) m.ComplexTan(z)), AddressOf Complex.Tan)},
+                       {("ln", lib1(Function(z) m.ComplexLn(z)), AddressOf Complex.Exp), ("log", lib1(Function(z) m.ComplexLog10(z)), Function(w) Complex.Pow(10, w)),
+                        ("arctan", lib1(Function(z) m.ComplexArcTan(z)), AddressOf Complex.Tan), ("sqr", lib1(Function(z) m.ComplexSqr(z)), Function(w) w * w)})
         Assert.Equal(CSng(Complex.Atan(Zs(0)).Real), m.ComplexArcTan(New B.ComplexBinomical With {.Real = 1.5, .Imaginario = -0.7}).Real, 3)
         Dim a As New B.ComplexBinomical With {.Real = 3, .Imaginario = 4}, b As New B.ComplexBinomical With {.Real = 1, .Imaginario = -2}
         Dim p = m.ComplexProduct(a, b), q = m.ComplexDivision(a, b)
@@ -46,25 +53,16 @@ Public Class MathTests
     <Fact>
     Public Sub L2_ComplexFunctionsOf003MatchKnownValues()
         Dim m As New BVMathFunctions
-        Dim fs As (String, Func(Of ComplexBinomical, ComplexBinomical), Func(Of Complex, Complex))() = {
-            ("sin", Function(z) m.ComplexSin(z), AddressOf Complex.Sin), ("cos", Function(z) m.ComplexCos(z), AddressOf Complex.Cos),
-            ("tan", Function(z) m.ComplexTan(z), AddressOf Complex.Tan)}
-        Dim inverses As (String, Func(Of ComplexBinomical, ComplexBinomical), Func(Of Complex, Complex))() = {
-            ("ln", Function(z) m.ComplexLn(z), AddressOf Complex.Exp), ("log", Function(z) m.ComplexLog10(z), Function(w) Complex.Pow(10, w)),
-            ("log of polar", Function(z) m.ComplexLog10(m.ComplexBin2Pol(z)), Function(w) Complex.Pow(10, w)),
-            ("arctan", Function(z) m.ComplexArcTan(z), AddressOf Complex.Tan)}
-        For Each z In Zs
-            Dim zb As New ComplexBinomical With {.Real = CSng(z.Real), .Imaginario = CSng(z.Imaginary)}
-            For Each f In fs
-                Dim r = f.Item2(zb)
-                Near(f.Item3(z), r.Real, r.Imaginario, f.Item1 & z.ToString())
-            Next
-            For Each f In inverses
-                Dim r = f.Item2(zb)
-                Dim back = f.Item3(New Complex(r.Real, r.Imaginario))
-                Near(z, CSng(back.Real), CSng(back.Imaginary), f.Item1 & z.ToString())
-            Next
-        Next
+        Dim lib3 = Function(f As Func(Of ComplexBinomical, ComplexBinomical)) New Func(Of Complex, Complex)(
+            Function(z)
+                Dim r = f(New ComplexBinomical(CSng(z.Real), CSng(z.Imaginary)))
+                Return New Complex(r.Real, r.Imaginario)
+            End Function)
+        CheckFunctions({("sin", lib3(Function(z) m.ComplexSin(z)), AddressOf Complex.Sin), ("cos", lib3(Function(z) m.ComplexCos(z)), AddressOf Complex.Cos),
+                        ("tan", lib3(Function(z) m.ComplexTan(z)), AddressOf Complex.Tan)},
+                       {("ln", lib3(Function(z) m.ComplexLn(z)), AddressOf Complex.Exp), ("log", lib3(Function(z) m.ComplexLog10(z)), Function(w) Complex.Pow(10, w)),
+                        ("log of polar", lib3(Function(z) m.ComplexLog10(m.ComplexBin2Pol(z))), Function(w) Complex.Pow(10, w)),
+                        ("arctan", lib3(Function(z) m.ComplexArcTan(z)), AddressOf Complex.Tan)})
     End Sub
 
     <Fact>

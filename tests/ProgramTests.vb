@@ -2,13 +2,7 @@
 Imports System.Numerics
 
 Public Class ProgramTests
-    Implements IDisposable
-    Private ReadOnly frm As BVFrm = StartLikeMain()
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        frm.Close()
-        frm.Dispose()
-    End Sub
+    Inherits WindowFixture
 
     ''' <summary>f at grid cell (u, v) of the default 50x50 grid over -10..10.</summary>
     Private Shared Function Z(ByVal u As Integer, ByVal v As Integer) As Complex

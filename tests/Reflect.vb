@@ -90,3 +90,14 @@ Friend Module Reflect
         Return Vertices(v)(w + u * pts.GetUpperBound(0)).Y
     End Function
 End Module
+
+''' <summary>The program's window, started as Main starts it, closed after each test.</summary>
+Public MustInherit Class WindowFixture
+    Implements IDisposable
+    Protected ReadOnly frm As BVFrm = StartLikeMain()
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        frm.Close()
+        frm.Dispose()
+    End Sub
+End Class
