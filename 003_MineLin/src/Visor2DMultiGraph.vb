@@ -433,9 +433,9 @@ Public Class Visor2DMultiGraph
 
     Protected Function GetFrame(ByVal FrameNumber As Integer, ByVal CreateIfNecesary As Boolean) As IFrameOfVisor
         If FrameNumber <> intFrameN.Id Then
-            ' Valid numbers are 0 to Count - 1 for an existing frame, and Count for a new one
-            ' when CreateIfNecesary is set. Anything else sends a message and keeps the
-            ' current frame.
+            ' Valid numbers are the ids of this visor's frames, and Count, the id the next frame
+            ' gets, for a new one when CreateIfNecesary is set. Anything else sends a message and
+            ' keeps the current frame.
             If ArrFrames.Contains(FrameNumber) Then
                 intFrameN = ArrFrames(FrameNumber)
 
@@ -504,11 +504,10 @@ Public Class Visor2DMultiGraph
     End Function
 
     Protected Function GetGraph(ByVal GraphId As Integer) As Boolean
-        Dim auxFrame As IFrameOfVisor
         Dim found As Boolean
 
         If HshTblIdGrp2IdFrm.ContainsKey(GraphId) Then
-            auxFrame = ArrFrames(HshTblIdGrp2IdFrm(GraphId))
+            intFrameN = ArrFrames(HshTblIdGrp2IdFrm(GraphId))
             intGraphN = FindGraph(GraphId)
             found = True
         Else
@@ -864,8 +863,9 @@ Public Class Visor2DMultiGraph
             Dim Serial As New GraphOfVisor2DSerial(intFrameN.Id, PenValue, SubGraphType.TReal)
             intGraphN = Serial
             intGraphN.intPen = PenValue.Clone
-            ' The samples are placed with the frame's own scales, and the graph, which has no
-            ' storage, is kept in its frame under its own id.
+            ' The samples are placed with the frame's own scales (setting WindowSize again fits the
+            ' X scale to the window), and the graph, which has no storage, is kept in its frame
+            ' under its own id.
             With DirectCast(intFrameN, IFrameXY)
                 Serial.ScaleX = .UsedScaleX
                 Serial.ScaleY = .UsedScaleY
