@@ -84,4 +84,44 @@ Public Class ParseTests
         Assert.Equal(-10.0F, a(0, 0).Imaginario, 4)
         Assert.Equal(-10.0F, a(2, 2).Real, 4)
     End Sub
+
+    <Fact>
+    Public Sub L4_ProductsAndQuotientsGoLeftToRightAndFunctionsTakeNamesAndParameters()
+        Dim p As New BVParse("2*z/4*3")
+        p.Parse()
+        Dim r = p.Calc(Bin(1, 1))
+        Assert.Equal(1.5F, r.Real, 4)
+        Assert.Equal(1.5F, r.Imaginario, 4)
+        p.strToParse = "8/4*2/2"
+        p.Parse()
+        Assert.Equal(2.0F, p.Calc(Bin(0, 0)).Real, 4)
+        p.strToParse = "sin(x)*cos(y)"
+        p.Parse()
+        Assert.Equal(CSng(Math.Sin(0.5) * Math.Cos(1.2)), p.Calc(0.5F, 1.2F).Real, 4)
+        p.strToParse = "sin(2)*cos(3)"
+        p.Parse()
+        Assert.Equal(CSng(Math.Sin(2) * Math.Cos(3)), p.Calc(0.0F, 0.0F).Real, 4)
+        p.strToParse = "x*x*x/20"
+        p.Parse()
+        Assert.Equal(0.4F, p.Calc(2.0F).Real, 4)
+        Dim k As New Parameters With {.Name = "k"}
+        k.Value.real = 1
+        p.addParam(k)
+        p.strToParse = "sin(k)+z"
+        p.Parse()
+        Assert.Equal(CSng(Math.Sin(1)), p.Calc(Bin(0, 0)).Real, 4)
+    End Sub
+
+    <Fact>
+    Public Sub L5_Storage3DParseBModifyParamChangesTheGrid()
+        Dim s As New Storage3DParseB With {.StrToParse = "k*z"}
+        Dim k As New Parameters With {.Name = "k"}
+        k.Value.real = 1
+        s.addParam(k)
+        s.Reset(3, 3)
+        Assert.Equal(-10.0F, s.DataArray(0, 0).Real, 4)
+        k.Value.real = 2
+        Assert.Equal(AddParamResult.Changed, s.ModifyParam(k))
+        Assert.Equal(-20.0F, s.DataArray(0, 0).Real, 4)
+    End Sub
 End Class

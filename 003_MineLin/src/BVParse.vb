@@ -895,16 +895,18 @@ Public Class BVParse
                         .Expresion = Microsoft.VisualBasic.Left(strEcuation, -caret - 1)
                     End If
 
+                    ' The first factor takes the operator that follows it, every later one the
+                    ' operator before it, so DoOperation combines the factors left to right.
                     If OpSgn = "/" Then
                         ArrayEcuation(ArrayEcuationUBound).Operation = TypeOperation.OpDiv
                     ElseIf OpSgn = "*" Then
                         ArrayEcuation(ArrayEcuationUBound).Operation = TypeOperation.OpMult
                     End If
                     If caret < 0 Then
+                        If OpSgn = "" Then ArrayEcuation(ArrayEcuationUBound).Operation = TypeOperation.OpMult
                         OpSgn = "*"
-                        ArrayEcuation(ArrayEcuationUBound).Operation = TypeOperation.OpMult
                     ElseIf caret > 0 Then
-                        ArrayEcuation(ArrayEcuationUBound).Operation = TypeOperation.OpDiv
+                        If OpSgn = "" Then ArrayEcuation(ArrayEcuationUBound).Operation = TypeOperation.OpDiv
                         OpSgn = "/"
                     End If
                     .idLink = ArrayEcuationUBound
@@ -1638,10 +1640,9 @@ Public Class BVParse
                                 TmpVal(i).Real = CSng(ArrayEcuation(i).Expresion)
                             End If
                         ElseIf ArrayEcuation(i).TypeOfString = TypeOfVar.pFunction Then
-                            ' A function node gets a value of its own only when it is the last
-                            ' node, that is, when its argument was a single name or number that
-                            ' was never split.
-                            If i = ArrayEcuationUBound Then
+                            ' A function node gets a value of its own when its argument was a
+                            ' single name or number that was never split.
+                            If IsLeaf(i) Then
                                 If ArrayEcuation(i).Expresion = strVariableCplx Then
                                     TmpVal(i).Real = xValue
                                 ElseIf ArrayEcuation(i).Expresion = strVariableRe Then
@@ -1654,6 +1655,8 @@ Public Class BVParse
                                     TmpVal(i).Real = 2.718281829
                                 ElseIf ArrayEcuation(i).Expresion = "j" Then
                                     TmpVal(i).Imaginario = 1
+                                ElseIf FindParamPosition(ArrayEcuation(i).Expresion) >= 0 Then
+                                    TmpVal(i) = DirectCast(Param(FindParamPosition(ArrayEcuation(i).Expresion)), Parameters).Value.binomical
                                 Else
                                     TmpVal(i).Real = CSng(ArrayEcuation(i).Expresion)
                                 End If
@@ -1759,7 +1762,7 @@ Public Class BVParse
                                 TmpVal(i).Real = CSng(ArrayEcuation(i).Expresion)
                             End If
                         ElseIf ArrayEcuation(i).TypeOfString = TypeOfVar.pFunction Then
-                            If i = ArrayEcuationUBound Then
+                            If IsLeaf(i) Then
                                 If ArrayEcuation(i).Expresion = strVariableCplx Then
                                     TmpVal(i).Real = xValue
                                 ElseIf ArrayEcuation(i).Expresion = strVariableRe Then
@@ -1772,6 +1775,8 @@ Public Class BVParse
                                     TmpVal(i).Real = 2.718281829
                                 ElseIf ArrayEcuation(i).Expresion = "j" Then
                                     TmpVal(i).Imaginario = 1
+                                ElseIf FindParamPosition(ArrayEcuation(i).Expresion) >= 0 Then
+                                    TmpVal(i) = DirectCast(Param(FindParamPosition(ArrayEcuation(i).Expresion)), Parameters).Value.binomical
                                 Else
                                     TmpVal(i).Real = CSng(ArrayEcuation(i).Expresion)
                                 End If
@@ -1895,7 +1900,7 @@ Public Class BVParse
                                 End If
                             Next
                         ElseIf ArrayEcuation(i).TypeOfString = TypeOfVar.pFunction Then
-                            If i = ArrayEcuationUBound Then
+                            If IsLeaf(i) Then
                                 If ArrayEcuation(i).Expresion = strVariableCplx Then
                                     TmpVal(i) = Svalue
                                 ElseIf ArrayEcuation(i).Expresion = strVariableRe Then
@@ -1910,6 +1915,8 @@ Public Class BVParse
                                 ElseIf ArrayEcuation(i).Expresion = "j" Then
                                     TmpVal(i).Modulo = 1
                                     TmpVal(i).Angulo = PI / 2
+                                ElseIf FindParamPosition(ArrayEcuation(i).Expresion) >= 0 Then
+                                    TmpVal(i) = DirectCast(Param(FindParamPosition(ArrayEcuation(i).Expresion)), Parameters).Value.polar
                                 Else
                                     If ArrayEcuation(i).Expresion >= 0 Then
                                         TmpVal(i).Modulo = ArrayEcuation(i).Expresion
@@ -2016,7 +2023,7 @@ Public Class BVParse
                                 End If
                             Next
                         ElseIf ArrayEcuation(i).TypeOfString = TypeOfVar.pFunction Then
-                            If i = ArrayEcuationUBound Then
+                            If IsLeaf(i) Then
                                 If ArrayEcuation(i).Expresion = strVariableCplx Then
                                     TmpVal(i) = Svalue
                                 ElseIf ArrayEcuation(i).Expresion = strVariableRe Then
@@ -2030,6 +2037,8 @@ Public Class BVParse
                                 ElseIf ArrayEcuation(i).Expresion = "j" Then
                                     TmpVal(i).Real = 0
                                     TmpVal(i).Imaginario = 1
+                                ElseIf FindParamPosition(ArrayEcuation(i).Expresion) >= 0 Then
+                                    TmpVal(i) = DirectCast(Param(FindParamPosition(ArrayEcuation(i).Expresion)), Parameters).Value.binomical
                                 Else
                                     TmpVal(i).Real = CSng(ArrayEcuation(i).Expresion)
                                     TmpVal(i).Imaginario = 0
@@ -2438,6 +2447,17 @@ Public Class BVParse
         DoParse = enuTemp
 
     End Function
+    ''' <summary>
+    ''' True when no node has node i as its parent, that is when its text was never split.
+    ''' </summary>
+    Private Function IsLeaf(ByVal i As Integer) As Boolean
+        Dim j As Integer
+        For j = i + 1 To ArrayEcuationUBound
+            If ArrayEcuation(j).ParentLink = i Then Return False
+        Next
+        Return True
+    End Function
+
     ''' <summary>
     ''' Index of the first parameter whose name equals ParamName, or -1.
     ''' </summary>

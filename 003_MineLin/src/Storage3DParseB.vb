@@ -108,8 +108,9 @@ Public Class Storage3DParseB
 
     Public Overloads Function ModifyParam(ByVal ModParam As Parameters) As AddParamResult Implements IInternalParse.ModifyParam
         Dim LocalResult As AddParamResult
-        LocalResult = objParse.ModifyParam(ModParam)
+        If objParse.ModifyParam(ModParam) Then LocalResult = AddParamResult.Changed Else LocalResult = AddParamResult.NoAvailable
         If LocalResult = AddParamResult.Changed Then intDataChanged = True
+        Return LocalResult
     End Function
     ''' <summary>
     ''' Evaluates the formula as f(x, y) with two real inputs: i runs along X and j along Y.
