@@ -76,6 +76,35 @@ Public Class MathTests
         Assert.Equal(5.0F, d.modulo, 4)
         d.modulo = 10
         Near(New Complex(6, 8), d.real, d.imaginario, "003 modulo")
+        Dim e As New MineLin.Complex(3, 4)
+        e.modulo = 10
+        Near(New Complex(6, 8), e.real, e.imaginario, "003 modulo of a rectangular value")
+        Dim f As New MineLin.Complex(New ComplexPolar With {.Modulo = 2, .Angulo = CSng(Math.PI / 2)})
+        f.real = 1
+        Near(New Complex(1, 2), f.real, f.imaginario, "003 real of a polar value")
+    End Sub
+
+    <Fact>
+    Public Sub L2_PowersWithExponentZeroOrANegativeRealBase()
+        Dim m As New B.BVMathFunctions, m3 As New BVMathFunctions
+        For Each zw In {({2.0F, 3.0F, 0.0F}), ({0.0F, 0.0F, 0.0F}), ({-4.0F, 0.0F, 0.5F}), ({-8.0F, 0.0F, 1.0F / 3})}
+            Dim expected = If(zw(0) = 0, Complex.One, Complex.Pow(New Complex(zw(0), zw(1)), zw(2)))
+            Dim r1 = m.ComplexExp(New B.ComplexBinomical With {.Real = zw(0), .Imaginario = zw(1)}, New B.ComplexBinomical With {.Real = zw(2)})
+            Dim r3 = m3.ComplexExp(New ComplexBinomical(zw(0), zw(1)), New ComplexBinomical(zw(2), 0))
+            Near(expected, r1.Real, r1.Imaginario, "001 power " & zw(0))
+            Near(expected, r3.Real, r3.Imaginario, "003 power " & zw(0))
+        Next
+        Assert.Equal(B.PointDescriptor.pZeroExpZero, m.ComplexExp(New B.ComplexBinomical, New B.ComplexBinomical).PointDescription)
+    End Sub
+
+    <Fact>
+    Public Sub L2_UnitStepOfAPolarValueInEveryQuadrant()
+        Dim m As New B.BVMathFunctions, m3 As New BVMathFunctions
+        For Each a In {0.3, 2.0, -2.5, 7 * Math.PI / 4, 3 * Math.PI / 4 + 2 * Math.PI}
+            Dim expected = If(Math.Cos(a) >= 0, 1.0F, 0.0F)
+            Assert.Equal(expected, m.ComplexEsc(New B.ComplexPolar With {.Modulo = 1, .Angulo = CSng(a)}).Modulo)
+            Assert.Equal(expected, m3.ComplexEsc(New ComplexPolar With {.Modulo = 1, .Angulo = CSng(a)}).Modulo)
+        Next
     End Sub
 
     <Fact>
@@ -112,17 +141,23 @@ Public Class MathTests
         Assert.Equal(3.0F, m.Order(4700))
         Assert.Equal(-3.0F, m.Order(0.002))
         Assert.Equal(1.23F, m.RoundNumber(1.2345, 2), 4)
+        Assert.Equal(1.23F, m.Decimales(1.234, 2), 4)
         ' Decibels are truncated to two decimals.
-        Assert.Equal(20.0F, m.DeciBell(10), 1)
+        Assert.Equal(20.0F, m.DeciBell(10))
         Assert.Equal(-6.02F, m.DeciBell(0.5), 1)
     End Sub
 
     <Fact>
-    Public Sub L2_AnglesConvertWithHalfATurnOfPi()
+    Public Sub L2_AnglesConvertAndShrinkIntoOneTurn()
         For Each m In New Object() {New B.BVMathFunctions, New BVMathFunctions}
             Assert.Equal(CSng(Math.PI), CSng(m.Degree2Rad(180.0F, True)), 4)
             Assert.Equal(90.0F, CSng(m.Rad2Degree(CSng(Math.PI / 2), True)), 3)
             Assert.Equal(CSng(Math.PI / 2), CSng(m.Degree2Rad(450.0F, True)), 4)
+            For Each d In {({270.0F, -90.0F}), ({725.0F, 5.0F}), ({-200.0F, 160.0F}), ({100.0F, 100.0F})}
+                Assert.Equal(d(1), CSng(m.ShrinkAngleDegree(d(0), False)), 3)
+            Next
+            Assert.Equal(CSng(7 - 2 * Math.PI), CSng(m.ShrinkAngle(7.0F, False)), 4)
+            Assert.Equal(CSng(4 - 2 * Math.PI), CSng(m.ShrinkAngle(4.0F, False)), 4)
         Next
         Dim m1 As New B.BVMathFunctions
         Assert.Equal(CSng(3 * Math.PI / 4), m1.CalcAngle(New B.ComplexBinomical With {.Real = -1, .Imaginario = 1}, True), 4)

@@ -185,6 +185,17 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub P8_ADragStartsFromTheViewThatWasSet()
+        Dim v = Visor(frm)
+        v.XRotation = 40
+        For i = 1 To 3
+            CallMethod(frm.Panel1, "OnMouseMove", New MouseEventArgs(MouseButtons.Left, 0, 100 + i, 100, 0))
+            LoopPass(frm)
+        Next
+        Assert.InRange(v.XRotation, 35, 39)
+    End Sub
+
+    <Fact>
     Public Sub P8_AClickOnThePanelShowsTheVisorWhoseRotationIsInDegrees()
         frm.PropertyGrid1.SelectedObject = Nothing
         CallMethod(frm, "OnPanel_Click", frm.Panel1, EventArgs.Empty)

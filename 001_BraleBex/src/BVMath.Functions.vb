@@ -294,7 +294,7 @@ Public Class BVMathFunctions
         ' An angle in [−π/2, π/2] puts the point in the right half-plane, so the step is 1 there.
         If Z1.Angulo <= PiSobre2 And Z1.Angulo >= -PiSobre2 Then
             ComplexEsc.Modulo = 1
-        ElseIf Z1.Angulo <= Math.PI Or Z1.Angulo >= -Math.PI Then
+        ElseIf Z1.Angulo <= Math.PI And Z1.Angulo >= -Math.PI Then
             ComplexEsc.Modulo = 0
         Else
             Z2.Angulo = ShrinkAngle(Z1.Angulo, False)
@@ -682,7 +682,7 @@ Public Class BVMathFunctions
                     If Z2.Real = 0 Then
                         'Cero exponente Cero
                         ComplexExp.Real = 1
-                        ComplexExp.Imaginario = 1
+                        ComplexExp.Imaginario = 0
                         ' 0^0 is flagged with pZeroExpZero so callers can tell it apart from a
                         ' computed value.
                         ComplexExp.PointDescription = PointDescriptor.pZeroExpZero
@@ -696,18 +696,18 @@ Public Class BVMathFunctions
                     ComplexExp.Real = 0
                     ComplexExp.Imaginario = 0
                 End If
-            ElseIf Z2.Imaginario = 0 Then
+            ElseIf Z2.Imaginario = 0 And (Z1.Real > 0 Or Z2.Real = Int(Z2.Real)) Then
+                ' A negative base with a non-integer exponent takes the general case below.
                 If Z2.Real = 0 Then
                     ComplexExp.Real = 1
-                    ComplexExp.Imaginario = 1
+                    ComplexExp.Imaginario = 0
                 Else
-                    ' Math.Pow gives NaN for a negative base with a non-integer exponent.
                     ComplexExp.Real = Math.Pow(Z1.Real, Z2.Real)
                     ComplexExp.Imaginario = 0
                 End If
             ElseIf Z2.Imaginario = 0 And Z2.Real = 0 Then
                 ComplexExp.Real = 1
-                ComplexExp.Imaginario = 1
+                ComplexExp.Imaginario = 0
             Else
                 'Exponentes grandes generan cálculos enormes!
                 Exponente = 0.5 * Math.Log(Math.Pow(Z1.Real, 2) + Math.Pow(Z1.Imaginario, 2))
@@ -731,7 +731,7 @@ Public Class BVMathFunctions
             'Z1.im <> 0
             If Z2.Imaginario = 0 And Z2.Real = 0 Then
                 ComplexExp.Real = 1
-                ComplexExp.Imaginario = 1
+                ComplexExp.Imaginario = 0
             Else
                 'Exponentes grandes generan cálculos enormes!
                 Exponente = 0.5 * Math.Log(Math.Pow(Z1.Real, 2) + Math.Pow(Z1.Imaginario, 2))
@@ -1582,10 +1582,10 @@ Public Class BVMathFunctions
         Else : ShrinkAngleDegree = DegreeAngle
         End If
         If Not BlnBetween360 Then
-            If DegreeAngle > 180 Then
-                ShrinkAngleDegree = DegreeAngle - 180
-            ElseIf DegreeAngle < -180 Then
-                ShrinkAngleDegree = DegreeAngle + 180
+            If ShrinkAngleDegree > 180 Then
+                ShrinkAngleDegree = ShrinkAngleDegree - 360
+            ElseIf ShrinkAngleDegree < -180 Then
+                ShrinkAngleDegree = ShrinkAngleDegree + 360
             End If
         End If
     End Function
@@ -1611,10 +1611,10 @@ Public Class BVMathFunctions
         Else : ShrinkAngle = Angle
         End If
         If Not BlnBetween360 Then
-            If Angle > Math.PI Then
-                ShrinkAngle = CSng(Angle - Math.PI)
-            ElseIf Angle < -Math.PI Then
-                ShrinkAngle = CSng(Angle + Math.PI)
+            If ShrinkAngle > Math.PI Then
+                ShrinkAngle = CSng(ShrinkAngle - Pi2)
+            ElseIf ShrinkAngle < -Math.PI Then
+                ShrinkAngle = CSng(ShrinkAngle + Pi2)
             End If
         End If
     End Function
@@ -1671,7 +1671,7 @@ Public Class BVMathFunctions
         If Value > 0 Then
             ' This is 20·log10(Value), cut to two decimals by Int, which rounds toward minus
             ' infinity. 2 gives 6.02 and 0.5 gives −6.03.
-            DeciBell = CSng(Int(2000 * Math.Log(Value) / Math.Log(10)) / 100)
+            DeciBell = CSng(Int(2000 * Math.Log10(Value)) / 100)
         Else
             DeciBell = -intOverflow
             BlnError = TypeOfMathError.ECantBeNegative
@@ -1736,7 +1736,7 @@ Public Class BVMathFunctions
     Public Function Decimales(ByRef Valor As Single, ByVal NroDec As Integer) As Single
         Dim ec2 As Single
         ec2 = CSng(Math.Pow(10, NroDec))
-        Decimales = Int(Valor * ec2 / ec2)
+        Decimales = Int(Valor * ec2) / ec2
     End Function
 
 #End Region

@@ -196,7 +196,7 @@ Public Class BVMathFunctions    'Math Error
         If Z1.Angulo <= BVMathFunctions.PiSobre2 And Z1.Angulo >= -BVMathFunctions.PiSobre2 Then
             ComplexEsc.Modulo = 1
         Else
-            If Z1.Angulo <= Math.PI Or Z1.Angulo >= -Math.PI Then
+            If Z1.Angulo <= Math.PI And Z1.Angulo >= -Math.PI Then
                 ComplexEsc.Modulo = 0
             Else
                 Z.Angulo = ShrinkAngle(Z1.Angulo, False)
@@ -470,7 +470,7 @@ Public Class BVMathFunctions    'Math Error
             If Z1.Real = 0 Then
                 If Z2.Imaginario = 0 Then
                     If Z2.Real = 0 Then
-                        ComplexExp.Real = 1 : ComplexExp.Imaginario = 1
+                        ComplexExp.Real = 1 : ComplexExp.Imaginario = 0
                         ComplexExp.PointDescription = PointDescriptor.pZeroExpZero
                     Else
                         ComplexExp.Real = 0 : ComplexExp.Imaginario = 0
@@ -479,19 +479,17 @@ Public Class BVMathFunctions    'Math Error
                     ComplexExp.Real = 0 : ComplexExp.Imaginario = 0
                 End If
             Else    'Real Z2.real
-                If Z2.Imaginario = 0 Then
+                ' A negative base with a non-integer exponent takes the general case below.
+                If Z2.Imaginario = 0 And (Z1.Real > 0 Or Z2.Real = Int(Z2.Real)) Then
                     If Z2.Real = 0 Then
-                        ComplexExp.Real = 1 : ComplexExp.Imaginario = 1
+                        ComplexExp.Real = 1 : ComplexExp.Imaginario = 0
                     Else
-                        ' A real base with a real exponent goes straight to Math.Pow. There, a
-                        ' negative base with a non-integer exponent gives NaN, because the complex
-                        ' branch is not taken.
                         ComplexExp.Real = Math.Pow(Z1.Real, Z2.Real)
                         ComplexExp.Imaginario = 0
                     End If
                 Else    'Real Z2.Imag
                     If Z2.Imaginario = 0 And Z2.Real = 0 Then
-                        ComplexExp.Real = 1 : ComplexExp.Imaginario = 1
+                        ComplexExp.Real = 1 : ComplexExp.Imaginario = 0
                     Else    'Caso General
                         lnMod = 0.5 * Math.Log(Math.Pow(Z1.Real, 2) + Math.Pow(Z1.Imaginario, 2))
                         ' Same [0, 2π) angle range as the general case below.
@@ -515,7 +513,7 @@ Public Class BVMathFunctions    'Math Error
             End If
         Else                'Imaginary Z1.Imag
             If Z2.Imaginario = 0 And Z2.Real = 0 Then
-                ComplexExp.Real = 1 : ComplexExp.Imaginario = 1
+                ComplexExp.Real = 1 : ComplexExp.Imaginario = 0
             Else    'Caso General
                 lnMod = 0.5 * Math.Log(Math.Pow(Z1.Real, 2) + Math.Pow(Z1.Imaginario, 2))
                 ' lnArg comes from CalcAngle with Bln360 True, so it lies in [0, 2π) and the
@@ -1002,10 +1000,10 @@ Public Class BVMathFunctions    'Math Error
             ValueZ = DegreeAngle
         End If
         If Not BlnBetween360 Then
-            If DegreeAngle > 180 Then
-                ValueZ = DegreeAngle - 180
-            ElseIf DegreeAngle < -180 Then
-                ValueZ = DegreeAngle + 180
+            If ValueZ > 180 Then
+                ValueZ = ValueZ - 360
+            ElseIf ValueZ < -180 Then
+                ValueZ = ValueZ + 360
             End If
         End If
         Return ValueZ
@@ -1021,10 +1019,10 @@ Public Class BVMathFunctions    'Math Error
             ValueZ = Angle
         End If
         If Not BlnBetween360 Then
-            If Angle > Math.PI Then
-                ValueZ = Angle - Math.PI
-            ElseIf Angle < -Math.PI Then
-                ValueZ = Angle + Math.PI
+            If ValueZ > Math.PI Then
+                ValueZ = ValueZ - Pi2
+            ElseIf ValueZ < -Math.PI Then
+                ValueZ = ValueZ + Pi2
             End If
         End If
         Return ValueZ

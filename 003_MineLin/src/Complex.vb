@@ -34,8 +34,9 @@ Public Class Complex
             Return objBin.Real
         End Get
         Set(ByVal Value As Single)
-            ' Setting one rectangular part marks the polar copy stale. The other rectangular
-            ' part keeps its previous value.
+            ' Setting one rectangular part brings the rectangular copy up to date first, then
+            ' marks the polar copy stale.
+            objBin = binomical
             objBin.Real = Value
             WhatIsUpdated = TypeWhatIsUpdated.TBinomical
         End Set
@@ -50,6 +51,7 @@ Public Class Complex
             Return objBin.Imaginario
         End Get
         Set(ByVal Value As Single)
+            objBin = binomical
             objBin.Imaginario = Value
             WhatIsUpdated = TypeWhatIsUpdated.TBinomical
         End Set
@@ -64,8 +66,9 @@ Public Class Complex
             Return objPol.Modulo
         End Get
         Set(ByVal Value As Single)
-            ' Setting one polar part marks the rectangular copy stale. The other polar part
-            ' keeps whatever objPol last held.
+            ' Setting one polar part brings the polar copy up to date first, then marks the
+            ' rectangular copy stale.
+            objPol = polar
             objPol.Modulo = Value
             WhatIsUpdated = TypeWhatIsUpdated.TPolar
         End Set
@@ -80,6 +83,7 @@ Public Class Complex
             Return objPol.Angulo
         End Get
         Set(ByVal Value As Single)
+            objPol = polar
             objPol.Angulo = Value
             WhatIsUpdated = TypeWhatIsUpdated.TPolar
         End Set

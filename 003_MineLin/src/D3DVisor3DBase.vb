@@ -298,6 +298,8 @@ Partial Public MustInherit Class D3DVisor3DBaseWithImplements
     Protected Sub RotatePlane()
         If Me.EnableRotation Then
             If EnableMouseRotation Then
+                ' The drag steps on from the current view, whatever set it.
+                Vector3Angle = New Vector3(xAngle * 50.0F, yAngle * 50.0F, 0.0F)
                 If MousePosition.X <> MouseOldPosition.X Then
                     If MousePosition.X < MouseOldPosition.X Then
                         ' X wraps from 157 to -157 and back. 157 / 50 = 3.14, so the range is
