@@ -27,6 +27,31 @@ Public Class BraleBexTests
     End Sub
 
     <Fact>
+    Public Sub DecodeReadsTrailingZerosAndRefusesTextWithoutDigitsInBothCopies()
+        Dim m As New MineLin.BraleBex
+        For Each pair In {("1.0k", 1000.0F), ("4.70k", 4700.0F), ("2.50k", 2500.0F)}
+            Assert.Equal(pair.Item2, B.DecodeMultiplos(pair.Item1))
+            Assert.Equal(pair.Item2, m.DecodeMultiplos(pair.Item1))
+            Assert.False(B.BlnError Or m.BlnError, pair.Item1)
+        Next
+        For Each typed In {"-", "x", "k", "xk"}
+            B.DecodeMultiplos(typed)
+            m.DecodeMultiplos(typed)
+            Assert.True(B.BlnError And m.BlnError, typed)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub MultiplosShowsAValueAHairUnderADecimalAndPicoBelowNanoInBothCopies()
+        Dim m As New MineLin.BraleBex
+        For Each c In {(4.7, "4.7"), (47000000000.0, "47G"), (0.000000000056, "56p")}
+            Assert.Equal(c.Item2, B.Multiplos(c.Item1, 2, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas))
+            Assert.Equal(c.Item2, B.Multiplos(c.Item1, 2, BraleBex.BraleBex.TypeOfDecimales.TDecimales))
+            Assert.Equal(c.Item2, m.Multiplos(c.Item1, 2, MineLin.BraleBex.TypeOfDecimales.TCifrasSignificativas))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub TrimStringCutsAtTheMarkerAndCifrasSignGrowsAsTheRangeNarrows()
         Assert.Equal("abc=", B.TrimString("abc=def", "=", True))
         Assert.Equal("def", B.TrimString("abc=def", "=", False))

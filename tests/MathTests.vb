@@ -141,6 +141,8 @@ Public Class MathTests
         Assert.Equal(3.0F, m.Order(4700))
         Assert.Equal(-3.0F, m.Order(0.002))
         Assert.Equal(1.23F, m.RoundNumber(1.2345, 2), 4)
+        Assert.Equal(4.7F, m.RoundNumber(4.7F, 2))
+        Assert.Equal(4.7F, New BVMathFunctions().RoundNumber(4.7F, 2))
         Assert.Equal(1.23F, m.Decimales(1.234, 2), 4)
         ' Decibels are truncated to two decimals.
         Assert.Equal(20.0F, m.DeciBell(10))

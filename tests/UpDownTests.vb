@@ -26,15 +26,23 @@ Public Class UpDownTests
     End Sub
 
     <Fact>
-    Public Sub CyclicLimitsWrapToTheOtherEnd()
-        Dim u = Make("0", "100", "1")
-        Dim f = GetType(BVUpDwnHeredado).GetField("Cyclic", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        f.SetValue(u, True)
-        u.Value = 100
-        u.UpButton()
-        Assert.Equal(0.0F, u.Value)
-        u.DownButton()
-        Assert.Equal(100.0F, u.Value)
+    Public Sub TypedTextStaysAsTypedWhileTheValueFollowsItClamped()
+        Using f As New Form
+            Dim u = Make("20", "200", "1"), x = Make("-100", "100", "1"), p = Make("0", "100", "1")
+            f.Controls.AddRange({u, x, p})
+            f.Show()
+            For Each c In {(u, "30", 30.0F, "30"), (x, "-5", -5.0F, "-5"), (p, "4.7k", 100.0F, "100")}
+                Dim box = c.Item1.Controls.OfType(Of TextBox)().Single()
+                box.Focus()
+                For i = 1 To c.Item2.Length
+                    box.Text = c.Item2.Substring(0, i)
+                    Assert.Equal(c.Item2.Substring(0, i), c.Item1.Text)
+                Next
+                Assert.Equal(c.Item3, c.Item1.Value)
+                CallMethod(c.Item1, "OnTextBoxKeyPress", box, New KeyPressEventArgs(ChrW(13)))
+                Assert.Equal(c.Item4, c.Item1.Text)
+            Next
+        End Using
     End Sub
 
     <Fact>
@@ -57,9 +65,13 @@ Public Class UpDownTests
         u.DownButton()
         Assert.Equal(4.0F, u.Value)
         u.StepType = BVUpDwnHeredado.TypeOfIncrement.Exponential
-        u.Value = 2
+        u.Value = 3
         u.UpButton()
         Assert.Equal(5.0F, u.Value)
+        u.Value = 3
+        u.DownButton()
+        Assert.Equal(2.0F, u.Value)
+        u.Value = 5
         u.UpButton()
         Assert.Equal(10.0F, u.Value)
     End Sub

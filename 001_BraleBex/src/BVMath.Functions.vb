@@ -1693,20 +1693,21 @@ Public Class BVMathFunctions
     ''' </remarks>
     Public Function RoundNumber(ByRef Valor As Single, ByRef NroDec As Integer) As Single
         'http://www.mcu.es/docs/calculo.htm
-        Dim dg, cx, ut As Single
+        Dim dg As Double, cx, ut As Single
 
         If Valor = 0 Then
             RoundNumber = 0
         Else
             ' Calcula el Módulo del número y la potencia a la que llevarlo
 
-            dg = Math.Abs(Valor)
+            ' A Single holds seven digits: 4.7 is 4.6999998 as a Single and keeps its decimal.
+            dg = CDbl(CStr(Math.Abs(Valor)))
             ' cx = 10^NroDec scales the kept digits. For 3666.8 with NroDec 2, ut becomes 1000,
             ' Int(366.68) = 366, and the result is 3660.
             cx = CSng(Math.Pow(10, NroDec))
 
             ' A partir de aquí, le calcula los decimales a truncar o el redondeo necesario
-            ut = Log10(dg)
+            ut = Log10(CSng(dg))
             If ut < 0 Then
                 ut = -Fix(ut)
                 ut = CSng(Math.Pow(10, ut))

@@ -34,6 +34,8 @@ Public Class BraleBex
         Try
             ' Cleared on every call, so the flag only reflects the last decode.
             BlnError = False
+            ' Text with no digit ("-", "x", "k", "xk") is no number.
+            If Not Valor Like "*#*" Then Throw New FormatException
             StrTmp = CStr(Val(Valor))
             ' Val reads only the leading number. Equal lengths mean the whole text was a plain
             ' number with no multiplier.
@@ -46,10 +48,9 @@ Public Class BraleBex
             If Valor Like "-*" Then StrTmp = Right(Valor, Len(Valor) - 1)
 
             ' Momentaneo hasta rretornar string devido
-            If Len(StrTmp) + 1 = Len(Valor) Then
-                ' One character left over is the multiplier letter: "4.7K" leaves "K". After a
-                ' leading "-" is dropped, StrTmp is always one shorter than Valor, so negative
-                ' input always takes this branch.
+            If Left(Valor, Len(Valor) - 1) Like "*#" And Not (Valor Like "*,*") Then
+                ' A digit before the last character makes that character the multiplier
+                ' letter: "4.7K" and "4.70K" leave "K".
                 StrTmp = Right(Valor, 1)
             ElseIf Len(StrTmp) + 3 = Len(Valor) And Not (Valor Like "*,*") Then
                 ' A three-character remainder is compared whole and matches no single multiplier
@@ -112,13 +113,15 @@ Public Class BraleBex
     '       o: ALLOCHAR$ -> String with multiples factors
     Public Function Multiplos(ByRef Valor As Double, ByVal CifrasSign As Integer, ByVal TypeOfCifres As TypeOfDecimales) As String
         Dim K As Single, K2 As Single, NumeroOrden As Single, StrErr As String
-        Dim NumeroAbs As Single
+        Dim NumeroAbs As Double
         Dim RetStr As String
         NumeroAbs = Math.Abs(Valor)
         ' The order is taken before rounding, so the prefix band is chosen from the unrounded
         ' magnitude.
         NumeroOrden = BVMathFunc.Order(NumeroAbs)
         If TypeOfCifres = TypeOfDecimales.TCifrasSignificativas Then NumeroAbs = BVMathFunc.RoundNumber(NumeroAbs, CifrasSign)
+        ' A Single holds seven digits: 4.7 is 4.6999998 as a Single and shows as 4.7.
+        NumeroAbs = CDbl(CStr(CSng(NumeroAbs)))
         If CifrasSign > 0 Then
             ' K scales the mantissa so that Int keeps CifrasSign decimals by truncating, not
             ' rounding. In the K band, 4700 with CifrasSign 2 gives Int(4700*100/1000)/100 = 4.7,
@@ -132,8 +135,8 @@ Public Class BraleBex
         End If
 
         If NumeroAbs < 1! Then
-            If NumeroOrden < -11! Then
-                StrErr = Int(Abs(NumeroAbs) * K * 1.0E+12!) / K
+            If NumeroOrden < -9! Then
+                StrErr = Int(Abs(NumeroAbs) * K * 1.0E+12) / K
                 RetStr = StrErr & "p"
             ElseIf NumeroOrden < -6! Then
                 StrErr = Int(Abs(NumeroAbs) * K * 1.0E+09!) / K

@@ -39,17 +39,18 @@ Public Class BVControlsMath
     End Function
 
     ''' <summary>
-    ''' Rounds through RoundLog in the direction of the step, then doubles or halves.
+    ''' Rounds through RoundLog against the direction of the step, then doubles or halves and
+    ''' rounds in the direction of the step: 3 goes up to 5 and down to 2.
     ''' </summary>
     Friend Function IncExp(ByRef Valor As Single, ByVal blnInc As Boolean) As Single
         Dim sglTmp, sglValor As Single
-        sglTmp = BVMathFunc.RoundLog((Valor), blnInc)
+        sglTmp = BVMathFunc.RoundLog((Valor), Not blnInc)
         If blnInc Then
             sglValor = 2 * sglTmp
-            Return BVMathFunc.RoundLog(sglValor, True)  'Safety, but not needed
+            Return BVMathFunc.RoundLog(sglValor, True)
         Else
             sglValor = 0.5 * sglTmp
-            Return BVMathFunc.RoundLog(sglValor, False) 'Safety, but not needed
+            Return BVMathFunc.RoundLog(sglValor, False)
         End If
     End Function
 

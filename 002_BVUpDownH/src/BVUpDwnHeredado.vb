@@ -43,6 +43,7 @@ Partial Public Class BVUpDwnHeredado
     Private Max As Single
     Private intValue As Single
     Private BlnRunning As Boolean
+    Private BlnTyping As Boolean
     Private IntIncrement As Single
     Private Cyclic As Boolean
     Private Min2SignChange As Single
@@ -86,7 +87,7 @@ Partial Public Class BVUpDwnHeredado
                 Else
                     intValue = Value
                 End If
-                Me.Text = objStrMath.Multiplos(intValue, 5, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas)
+                If Not BlnTyping Then Me.Text = objStrMath.Multiplos(intValue, 5, BraleBex.BraleBex.TypeOfDecimales.TCifrasSignificativas)
                 BlnRunning = False
             End If
         End Set
@@ -276,17 +277,25 @@ Partial Public Class BVUpDwnHeredado
 
     ''' <summary>
     ''' Runs on every text change, including each keystroke. Text that cannot be parsed yet leaves
-    ''' Value unchanged; parsable text is clamped at once.
+    ''' Value unchanged; parsable text sets Value, clamped, without rewriting the text under the
+    ''' caret. Enter or leaving the box shows the clamped value (ValidateEditText).
     ''' </summary>
     Public Sub OnTextChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
         Dim dblTmp As Single
-        dblTmp = objStrMath.DecodeMultiplos(Text)
+        dblTmp = objStrMath.DecodeMultiplos((Text))
         If objStrMath.BlnError Then
             Result = UpDwnStates.EParseError
             SendMessage()
         Else
+            BlnTyping = True
             Value = dblTmp
+            BlnTyping = False
         End If
+    End Sub
+
+    Protected Overrides Sub ValidateEditText()
+        UserEdit = False
+        UpdateEditText()
     End Sub
 
 End Class

@@ -1063,11 +1063,12 @@ Public Class BVMathFunctions    'Math Error
     ''' RoundNumber(0.02468, 1) = 0.02. The sign is restored at the end.
     ''' </summary>
     Public Function RoundNumber(ByVal Valor As Single, ByVal NroDec As Integer) As Single
-        Dim Num, Den, Val1, w As Single
+        Dim Num, Den, w As Single, Val1 As Double
         If Valor = 0 Then
             RoundNumber = 0 : Exit Function
         End If
-        Val1 = Math.Abs(Valor)
+        ' A Single holds seven digits: 4.7 is 4.6999998 as a Single and keeps its decimal.
+        Val1 = CDbl(CStr(Math.Abs(Valor)))
         Den = Math.Pow(10, NroDec)
         w = Log10(Val1)
         If w < 0 Then

@@ -26,6 +26,8 @@ Public Class BraleBex
 
         Try
             BlnError = False
+            ' Text with no digit ("-", "x", "k", "xk") is no number.
+            If Not Valor Like "*#*" Then Throw New FormatException
 
             ' Val reads only the leading numeric part and stops at a comma or a prefix letter, so
             ' an equal length means the whole text was a plain number.
@@ -34,10 +36,10 @@ Public Class BraleBex
                 DecodeMultiplos = CType(VTmp, Single)
                 Exit Function
             End If
-            ' For a negative input VTmp becomes the text after the sign, so the next test always
-            ' picks the last character as the prefix.
+            ' A digit before the last character makes that character the prefix: "4.70K" leaves
+            ' "K".
             If Valor Like "-*" Then VTmp = Right(Valor, Len(Valor) - 1)
-            If (Len(VTmp) + 1) = Len(Valor) Then
+            If Left(Valor, Len(Valor) - 1) Like "*#" And Not (Valor Like "*,*") Then
                 VTmp = Right(Valor, 1)
             ElseIf (Len(VTmp) + 3) = Len(Valor) And Not (Valor Like "*,*") Then
                 VTmp = Right(Valor, 3)
@@ -108,7 +110,7 @@ Public Class BraleBex
 
         Dim Cifras, CifrasTemp As Single
         Dim Orden As Single
-        Dim Abs_Valor As Single
+        Dim Abs_Valor As Double
         Dim StrTemp As String
 
         ' Single keeps about 7 significant digits, so any extra Double precision is lost here.
@@ -120,6 +122,8 @@ Public Class BraleBex
         If TypeOfCifres = TypeOfDecimales.TCifrasSignificativas Then
             Abs_Valor = BVMathFunc.RoundNumber(Abs_Valor, CifrasSign)
         End If
+        ' A Single holds seven digits: 4.7 is 4.6999998 as a Single and shows as 4.7.
+        Abs_Valor = CDbl(CStr(CSng(Abs_Valor)))
 
         ' When CifrasSign is zero or negative, Cifras is 1 and prefixed values keep no decimals.
         If CifrasSign > 0 Then
@@ -131,8 +135,8 @@ Public Class BraleBex
         End If
 
         If Abs_Valor < 1 Then
-            If Orden < -11 Then
-                StrTemp = CStr(Int(System.Math.Abs(Abs_Valor) * Cifras * 1000000000000.0F) / Cifras)
+            If Orden < -9 Then
+                StrTemp = CStr(Int(System.Math.Abs(Abs_Valor) * Cifras * 1000000000000.0) / Cifras)
                 Multiplos = StrTemp & "p"
             ElseIf Orden < -6 Then
                 StrTemp = CStr(Int(System.Math.Abs(Abs_Valor) * Cifras * 1000000000.0F) / Cifras)
