@@ -142,4 +142,24 @@ Public Class BarrierTests
         Assert.Equal(4.0F, c.imaginario, 4)
         Assert.Equal(0.0F, b.CalcNextValue().modulo, 4)
     End Sub
+
+    <Fact>
+    Public Sub L6_TheComplexBarrierReachesItsEndInEachRunType()
+        Dim runs = {(BarrierRunTypes.BRunToTheEnd, 1.0F, 1.0F, 3.0F, -1.0F, {1.5, 2, 2.5, 3, 3, 3}),
+                    (BarrierRunTypes.BRunGoAndCome, 1.0F, 1.0F, 3.0F, -1.0F, {1.5, 2, 2.5, 3, 2.5, 2, 1.5, 1, 1.5}),
+                    (BarrierRunTypes.BRunAndReStart, 1.0F, 1.0F, 3.0F, -1.0F, {1.5, 2, 2.5, 3, 1, 1.5}),
+                    (BarrierRunTypes.BRunAndReStart, 3.0F, 0.0F, -1.0F, 0.0F, {2, 1, 0, -1, 3, 2})}
+        For Each r In runs
+            Dim b As New BVComplexBarrier With {.FireType = FireTypes.FExternal, .RunType = r.Item1, .NumberOfPoints = 4}
+            b.EndValue = New MineLin.Complex(r.Item4, r.Item5)
+            b.InitValue = New MineLin.Complex(r.Item2, r.Item3)
+            For Each re In r.Item6
+                Dim v = b.CalcNextValue()
+                ' Each value lies on the line from InitValue to EndValue.
+                Dim im = r.Item3 + (re - r.Item2) * If(r.Item4 = r.Item2, 0, (r.Item5 - r.Item3) / (r.Item4 - r.Item2))
+                Assert.Equal(re, v.real, 3)
+                Assert.Equal(im, v.imaginario, 3)
+            Next
+        Next
+    End Sub
 End Class

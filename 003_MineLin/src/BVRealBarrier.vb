@@ -397,23 +397,30 @@ Public Class BVComplexBarrier
         Public Function CalcNextValue() As Complex
                 intBarrierState = BarrierState.BStopped
                 Dim temp As New Complex
+                ' The ends are found by the distance gone from Min, |Max - Min| at the max; half a
+                ' step absorbs the rounding of the sums.
+                Dim Gone As Single = objMath.ComplexModule(internalValue.binomical, Min.binomical)
+                Dim blnAtMax As Boolean = Gone >= objMath.ComplexModule(Max.binomical, Min.binomical) - intStep.modulo / 2
 
                 If intRunType = BarrierRunTypes.BRunAndReStart Then
-                        If internalValue.modulo < Max.modulo Then  'not the max
+                        If Not blnAtMax Then  'not the max
                                 temp.binomical = objMath.ComplexAdd(internalValue, intStep)
                         Else
                                 temp = Min  'Go to the Init value
                         End If
                 ElseIf intRunType = BarrierRunTypes.BRunGoAndCome Then
-                        Debugger.Break()
-                        If internalValue.modulo < Max.modulo Then  'not the max
+                        ' As in BVRealBarrier, blnGo keeps the direction and each end turns it.
+                        If blnGo And blnAtMax Or Not blnGo And Gone < intStep.modulo / 2 Then blnGo = Not blnGo
+                        If blnGo Then
                                 temp.binomical = objMath.ComplexAdd(internalValue, intStep)
-                        Else  'reach the max
-                                temp = Max
+                        Else
+                                temp.binomical = objMath.ComplexSub(internalValue, intStep)
                         End If
                 Else  'BarrierRunTypes.BRunToTheEnd
-                        Debugger.Break()
-                        temp = Min
+                        If Not blnAtMax Then  'not the max
+                                temp.binomical = objMath.ComplexAdd(internalValue, intStep)
+                        Else : temp = Max
+                        End If
                 End If
 
                 internalValue = temp
