@@ -13,11 +13,15 @@ Public Class ProgramTests
     Public Sub P1_StartLoadsSinOfTheDefaultGridIntoTheVertexBuffer()
         Dim v = Visor(frm)
         Assert.Equal(EEngineState.EReady, v.EngineState)
-        For Each uv In {({0, 0}), ({10, 37}), ({48, 5})}
+        For Each uv In {({0, 0}), ({10, 37}), ({48, 5}), ({49, 49})}
             Dim expected = Complex.Sin(0.3 * Z(uv(0), uv(1))).Real
             Assert.Equal(expected, Height(v, uv(0), uv(1)), 3)
         Next
-        Assert.Equal(49 * 49, Vertices(v).Length)
+        Assert.Equal(50 * 50, Vertices(v).Length)
+        ' Two triangles join every cell, the last row and column included.
+        Dim indices = CType(Device(frm).Indices.Data, Integer())
+        Assert.Equal(49 * 49 * 6, indices.Length)
+        Assert.Equal(50 * 50 - 1, indices.Max())
         Assert.Equal("sin(0.3*z)", frm.CboString2Parse.Text)
     End Sub
 
@@ -48,6 +52,9 @@ Public Class ProgramTests
         Assert.StartsWith("Error ", frm.SttsBrMain.Panels(0).Text)
         Assert.Equal("Error " & [Enum].GetName(GetType(TypeOfParseError), Storage(frm).ParseResult), frm.SttsBrMain.Panels(0).Text)
         Assert.DoesNotContain("sin(z", frm.CboString2Parse.Items.Cast(Of String)())
+        Enter("")
+        Assert.Equal("Error ENoString", frm.SttsBrMain.Panels(0).Text)
+        Assert.Equal(before, Height(Visor(frm), 12, 34))
     End Sub
 
     <Fact>
@@ -78,7 +85,15 @@ Public Class ProgramTests
             part.Item1.PerformClick()
             Assert.True(part.Item1.Checked)
             Assert.Equal(part.Item2, Height(Visor(frm), 20, 3), 3)
+            Assert.Equal(Visor(frm).ScaleY, frm.BvUpDwnYScale.Value)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub P4_TheVisorsSubGraphModeInTheGridShowsThatPart()
+        Visor(frm).SubGraphMode = SubGraphType.TModule
+        Assert.Equal(Complex.Sin(0.3 * Z(0, 0)).Magnitude, Height(Visor(frm), 0, 0), 3)
+        Assert.Equal(SubGraphType.TModule, Storage(frm).SubGraphMode)
     End Sub
 
     <Fact>
@@ -92,12 +107,12 @@ Public Class ProgramTests
     <Fact>
     Public Sub P5_PointsAndRangesReachTheBuffersAtOnce()
         frm.BvUpDwnNPoints.Value = 60
-        Assert.Equal(59 * 59, Vertices(Visor(frm)).Length)
+        Assert.Equal(60 * 60, Vertices(Visor(frm)).Length)
         frm.BvUpDwnXStart.Value = -5
         Dim zz As New Complex(-5 + 15 / 59 * 30, -10 + 20 / 59 * 4)
         Assert.Equal(Complex.Sin(0.3 * zz).Real, Height(Visor(frm), 30, 4), 3)
         frm.BvUpDwnNPoints.Value = 200
-        Assert.Equal(199 * 199, Vertices(Visor(frm)).Length)
+        Assert.Equal(200 * 200, Vertices(Visor(frm)).Length)
         frm.BvUpDwnYEnd.Value = 0
         Dim zz2 As New Complex(-5 + 15 / 199 * 100, -10 + 10 / 199 * 150)
         Assert.Equal(Complex.Sin(0.3 * zz2).Real, Height(Visor(frm), 100, 150), 3)
@@ -110,7 +125,12 @@ Public Class ProgramTests
         frm.BvUpDwnYScale.Value = 3
         Enter("z^2")
         Assert.Equal(3.0F, Visor(frm).ScaleY)
+        Dim axis = AxisVertices(Visor(frm))(3).Y
+        Assert.Equal(CSng(GetField(Visor(frm), "AxisLenght")) / 3, axis, 3)
+        Enter("z^2/10")
         frm.ChkAutoScale.Checked = True
+        Assert.Equal(2.00083F, Visor(frm).ScaleY, 3)
+        Assert.Equal(Visor(frm).ScaleY, frm.BvUpDwnYScale.Value)
         Enter("z^3")
         Assert.NotEqual(3.0F, Visor(frm).ScaleY)
     End Sub
@@ -119,8 +139,13 @@ Public Class ProgramTests
     Public Sub P5_GeneralScaleAndProportionalPlaneReachTheVisor()
         frm.BvUpDwnGralScale.Value = 2
         Assert.Equal(2.0F, Visor(frm).ScaleGral)
+        frm.BvUpDwnYStart.Value = 0
+        frm.BvUpDwnYEnd.Value = 5
         frm.ChkXYProportional.Checked = True
         Assert.True(Visor(frm).PlaneXYIsProportional)
+        Assert.Equal(0.25F, CSng(GetField(Visor(frm), "intGrlAxisZScale")) / CSng(GetField(Visor(frm), "intXScale")), 4)
+        frm.ChkXYProportional.Checked = False
+        Assert.Equal(GetField(Visor(frm), "intXScale"), GetField(Visor(frm), "intGrlAxisZScale"))
     End Sub
 
     <Fact>
@@ -218,7 +243,7 @@ Public Class ProgramTests
         Assert.Same(frm.Panel1, Device(frm).Target)
         Assert.Empty(Application.OpenForms.OfType(Of FrmFullScreen)())
         LoopPass(frm)
-        Assert.Equal(49 * 49, Vertices(Visor(frm)).Length)
+        Assert.Equal(50 * 50, Vertices(Visor(frm)).Length)
     End Sub
 
     <Fact>

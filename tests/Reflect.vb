@@ -84,10 +84,10 @@ Friend Module Reflect
         Return CType(CType(GetField(v, "vertexBufferAxis"), VertexBuffer).Lock(0, LockFlags.None), CustomVertex.PositionColored())
     End Function
 
-    ''' <summary>The value the visor put at grid cell (u, v): vertex v + u * stride.</summary>
+    ''' <summary>The value the visor put at grid cell (u, v): vertex v + u * (samples in a row).</summary>
     Function Height(ByVal v As D3DVisor3DU, ByVal u As Integer, ByVal w As Integer) As Single
         Dim pts As ComplexUndefinied(,) = CType(GetField(v, "points"), ComplexUndefinied(,))
-        Return Vertices(v)(w + u * pts.GetUpperBound(0)).Y
+        Return Vertices(v)(w + u * (pts.GetUpperBound(1) + 1)).Y
     End Function
 End Module
 

@@ -287,10 +287,17 @@ Partial Public Class BVUpDwnHeredado
             Result = UpDwnStates.EParseError
             SendMessage()
         Else
-            BlnTyping = True
             Value = dblTmp
-            BlnTyping = False
         End If
+    End Sub
+
+    ''' <summary>
+    ''' While the TextChanged handlers run, the values they set do not rewrite the text.
+    ''' </summary>
+    Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
+        BlnTyping = True
+        MyBase.OnTextChanged(e)
+        BlnTyping = False
     End Sub
 
     Protected Overrides Sub ValidateEditText()

@@ -377,15 +377,15 @@ Public Class BVFrm
     ''' y Updatesub menu cuando varios elementos cambia dinamicamente de valor</remarks>
     Private Sub Run()
         If RunningDemo = DemoRuning.Normal3D Or RunningDemo = DemoRuning.Demo1 Or RunningDemo = DemoRuning.Demo2 Then
-            If RunningDemo = DemoRuning.Demo1 Or RunningDemo = DemoRuning.Demo2 Then
-                ' ResetScale is True only while the new formula is assigned. It then goes back to
-                ' False, the value the demo setup leaves it at.
-                objVisor3D.ResetScale = True
+            ' ResetScale is True only while the new formula is assigned. It then goes back to
+            ' False, the value the demo setup leaves it at.
+            If RunningDemo = DemoRuning.Demo1 Or RunningDemo = DemoRuning.Demo2 Then objVisor3D.ResetScale = True
+            Try
                 objStorage3D.StrToParse = CboString2Parse.Text
-                objVisor3D.ResetScale = False
-            Else
-                objStorage3D.StrToParse = CboString2Parse.Text
-            End If
+            Catch ex As Exception
+                ' An empty formula throws once the parser has set ENoString, which is shown below.
+            End Try
+            If RunningDemo = DemoRuning.Demo1 Or RunningDemo = DemoRuning.Demo2 Then objVisor3D.ResetScale = False
 
             ' Only formulas that parse go into the combo history. On failure the status bar shows
             ' the TypeOfParseError name.

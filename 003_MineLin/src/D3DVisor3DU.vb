@@ -148,6 +148,7 @@ Public Class D3DVisor3DU
                     SU.ScaleY.ScreenMin = MinBufferValue
                     objScale = SU.ScaleY
                     intYScale = objScale.Scale
+                    objXYFactor.Reset(SU.StartX, SU.EndX, SU.StartY, SU.EndY)
                     'Subgraph
                     SubGraphMode = SU.SubGraphMode
                     TypeOfGraph = SU.GraphMode
@@ -174,6 +175,8 @@ Public Class D3DVisor3DU
             ' A change redraws only when the engine is ready and AutoUpdate is on. Otherwise the
             ' flag waits for the next RedrawAll.
             If TypeOfSubGraph <> Value Then
+                ' A storage computes the part itself, and its OnDataChanged redraws.
+                If blnUseExternalData Then SU.SubGraphMode = Value : Exit Property
                 TypeOfSubGraph = Value
                 blnSubGraphTypeChanged = True
                 If EngineState = EEngineState.EReady Then
@@ -220,6 +223,9 @@ Public Class D3DVisor3DU
                         intYScale = objScale.Scale
                         blnScaleChanged = False
                     End If
+                    ' The scale fits the data shown, whatever set the scale before.
+                    intYScale = objScale.Scale
+                    UpdateAxisY()
                 End If
             End If
         End Set
@@ -232,12 +238,10 @@ Public Class D3DVisor3DU
         End Get
         Set(ByVal value As Boolean)
             blnPlaneXYProportional = value
-            ' Turning proportionality off copies the factors from objXYFactor. Turning it on keeps
-            ' the current scales.
-            If Not blnPlaneXYProportional Then
-                intXScale = objXYFactor.XFactor
-                intGrlAxisZScale = objXYFactor.YFactor
-            End If
+            ' Ticked, the plane keeps the proportion of the storage's X and Y ranges (YFactor is
+            ' their quotient); unticked it is square.
+            intGrlAxisZScale = intXScale
+            If blnPlaneXYProportional Then intGrlAxisZScale = intXScale / objXYFactor.YFactor
         End Set
     End Property
 #End Region 'Fin de Propiedades no Implementadas
@@ -267,7 +271,10 @@ Public Class D3DVisor3DU
             SU.ScaleY.ScreenMin = MinBufferValue
             objScale = SU.ScaleY
             If blnAutoResize Then intYScale = objScale.Scale
+            objXYFactor.Reset(SU.StartX, SU.EndX, SU.StartY, SU.EndY) : PlaneXYIsProportional = blnPlaneXYProportional
             'SubGraph
+            ' A part change reaches no up-down handler, so the up-downs are told of its scale.
+            Dim blnNewPart As Boolean = TypeOfSubGraph <> SU.SubGraphMode
             TypeOfSubGraph = SU.SubGraphMode
             TypeOfGraph = SU.GraphMode
             'Form
@@ -277,6 +284,7 @@ Public Class D3DVisor3DU
             ' already set, and the property's own redraw is not triggered.
             UpdateAxis()
             RedrawAll()
+            If blnNewPart Then RaiseEvent OnInternalScaleChanged()
         Else
             Debugger.Break()
             RaiseEvent SendMessage(Me, "no deberia pasar, no se saco el EventHandler!!!")
@@ -300,6 +308,8 @@ Public Class D3DVisor3DU
 
     Protected Sub UpdateAxisY()
         LabelRadioY = LabelRadio
+        ' The vertical axis' half length is AxisLenght / intYScale.
+        If Not vertexBufferAxis Is Nothing Then CreateVertexBufferAxis(vertexBufferAxis)
     End Sub
     Private Sub SetMaxMinValues()
 
@@ -413,7 +423,7 @@ Public Class D3DVisor3DU
                                        Pool.Default)
 
         vertexBufferValue = New VertexBuffer(GetType(CustomVertex.PositionColored), _
-                                       points.GetUpperBound(0) * points.GetUpperBound(1), _
+                                       (points.GetUpperBound(0) + 1) * (points.GetUpperBound(1) + 1), _
                                        intDevice, _
                                        Usage.WriteOnly, _
                                        CustomVertex.PositionColored.Format, _
@@ -470,7 +480,7 @@ Public Class D3DVisor3DU
         intDevice.DrawIndexedPrimitives(PrimitiveType.TriangleList, _
                                         0, _
                                         0, _
-                                        points.GetUpperBound(0) * points.GetUpperBound(1), _
+                                        (points.GetUpperBound(0) + 1) * (points.GetUpperBound(1) + 1), _
                                         0, _
                                         CInt(vert_size / 3))
 
@@ -534,23 +544,24 @@ Public Class D3DVisor3DU
     End Sub
 
     ''' <summary>
-    ''' Builds two triangles per grid cell. The row stride is points.GetUpperBound(0), the same
-    ''' stride CreateVertexBufferValue uses. With stride 10, the cell at latestU = latestV = 1 gets
-    ''' indices 0, 10, 1 and 1, 10, 11 from slot 0, and the next cell along latestU starts at slot
-    ''' 6.
+    ''' Builds two triangles per grid cell. The row stride is the number of samples in a row,
+    ''' the same stride CreateVertexBufferValue uses. With stride 11, the cell at latestU = latestV
+    ''' = 1 gets indices 0, 11, 1 and 1, 11, 12 from slot 0, and the next cell along latestU starts
+    ''' at slot 6.
     ''' </summary>
     Protected Sub CreateIndexBuffer(ByRef iB As IndexBuffer)
         Dim latestU, latestV As Int32, indexCounter As Int32
-        For latestV = 1 To points.GetUpperBound(0) - 2
-            For latestU = 1 To points.GetUpperBound(1) - 2
-                indexCounter = 6 * (latestU - 1 + (latestV - 1) * points.GetUpperBound(0))
+        Dim stride As Int32 = points.GetUpperBound(1) + 1
+        For latestV = 1 To points.GetUpperBound(0)
+            For latestU = 1 To points.GetUpperBound(1)
+                indexCounter = 6 * (latestU - 1 + (latestV - 1) * points.GetUpperBound(1))
                 ' Indices are Int32, so the 500 x 500 grid that the points up-down allows fits.
-                Indices(indexCounter) = CInt((latestV - 1) * points.GetUpperBound(0) + (latestU - 1))
-                Indices(indexCounter + 1) = CInt((latestV - 0) * points.GetUpperBound(0) + (latestU - 1))
-                Indices(indexCounter + 2) = CInt((latestV - 1) * points.GetUpperBound(0) + (latestU - 0))
-                Indices(indexCounter + 3) = CInt((latestV - 1) * points.GetUpperBound(0) + (latestU - 0))
-                Indices(indexCounter + 4) = CInt((latestV - 0) * points.GetUpperBound(0) + (latestU - 1))
-                Indices(indexCounter + 5) = CInt((latestV - 0) * points.GetUpperBound(0) + (latestU - 0))
+                Indices(indexCounter) = CInt((latestV - 1) * stride + (latestU - 1))
+                Indices(indexCounter + 1) = CInt((latestV - 0) * stride + (latestU - 1))
+                Indices(indexCounter + 2) = CInt((latestV - 1) * stride + (latestU - 0))
+                Indices(indexCounter + 3) = CInt((latestV - 1) * stride + (latestU - 0))
+                Indices(indexCounter + 4) = CInt((latestV - 0) * stride + (latestU - 1))
+                Indices(indexCounter + 5) = CInt((latestV - 0) * stride + (latestU - 0))
             Next latestU
         Next latestV
         iB.SetData(Indices, 0, LockFlags.None)
@@ -582,7 +593,7 @@ Public Class D3DVisor3DU
     End Sub
 
     ''' <summary>
-    ''' The vertex at latestV + latestU * GetUpperBound(0) gets its height and colour from the same
+    ''' The vertex at latestV + latestU * stride (the samples in a row) gets its height and colour from the same
     ''' value. Real and modulus views read .real, the modulus after ConvertTo has turned the points
     ''' to polar form; the other views read .imaginario.
     ''' </summary>
@@ -591,18 +602,19 @@ Public Class D3DVisor3DU
         'atencion en este codigo se recorre por columnas y no por filas
         'no se respeta intensidad minima del color
         Dim latestU, latestV As Int32
+        Dim stride As Int32 = points.GetUpperBound(1) + 1
         If TypeOfSubGraph = SubGraphType.TReal Or TypeOfSubGraph = SubGraphType.TModule Then
-            For latestU = 0 To points.GetUpperBound(0) - 1
-                For latestV = 0 To points.GetUpperBound(1) - 1
-                    vertexBufferData(latestV + latestU * points.GetUpperBound(0)).SetPosition(New Vector3(latestU, points(latestU, latestV).real, latestV))
-                    vertexBufferData(latestV + latestU * points.GetUpperBound(0)).Color = CInt(objRGBValue.RGBEscPictColor(points(latestU, latestV).real))
+            For latestU = 0 To points.GetUpperBound(0)
+                For latestV = 0 To points.GetUpperBound(1)
+                    vertexBufferData(latestV + latestU * stride).SetPosition(New Vector3(latestU, points(latestU, latestV).real, latestV))
+                    vertexBufferData(latestV + latestU * stride).Color = CInt(objRGBValue.RGBEscPictColor(points(latestU, latestV).real))
                 Next latestV
             Next latestU
         Else
-            For latestU = 0 To points.GetUpperBound(0) - 1
-                For latestV = 0 To points.GetUpperBound(1) - 1
-                    vertexBufferData(latestV + latestU * points.GetUpperBound(0)).SetPosition(New Vector3(latestU, points(latestU, latestV).imaginario, latestV))
-                    vertexBufferData(latestV + latestU * points.GetUpperBound(0)).Color = CInt(objRGBValue.RGBEscPictColor(points(latestU, latestV).imaginario))
+            For latestU = 0 To points.GetUpperBound(0)
+                For latestV = 0 To points.GetUpperBound(1)
+                    vertexBufferData(latestV + latestU * stride).SetPosition(New Vector3(latestU, points(latestU, latestV).imaginario, latestV))
+                    vertexBufferData(latestV + latestU * stride).Color = CInt(objRGBValue.RGBEscPictColor(points(latestU, latestV).imaginario))
                 Next latestV
             Next latestU
         End If
