@@ -131,6 +131,14 @@ Public Class Frames2DTests
         V.YAxisType = EAxisType.Logarithmic
         Assert.Equal(EAxisType.Linear, V.YAxisType)
         Assert.Contains("In Logaritmic Scales Minimum value must be grater than 0", said)
+        Dim positive = Storage("x")
+        positive.StartX = 1
+        positive.EndX = 100
+        V.Add(positive, Visor2DMultiGraph.FramePos.NewFrame, True)
+        V.XAxisType = EAxisType.Logarithmic
+        said.Clear()
+        positive.StartX = -5
+        Assert.Contains("In Logaritmic Scales Minimum value must be grater than 0", said)
     End Sub
 
     <Fact>
@@ -187,6 +195,10 @@ Public Class Frames2DTests
             Assert.NotEqual(white, small.GetPixel(onA.X \ 2, onA.Y \ 2).ToArgb())
             Assert.Equal(white, small.GetPixel(empty.X \ 2, empty.Y \ 2).ToArgb())
             Assert.Equal(255, small.GetPixel(5, 5).A)
+        End Using
+        V.Add(Storage("x*x"), Visor2DMultiGraph.FramePos.NewFrame, True)
+        Using one = CType(V.GetImage(ga), Bitmap)
+            Assert.NotEqual(white, one.GetPixel(CInt(f.FrameCalcX.Calc(3)), CInt(f.FrameCalcY.Calc(3))).ToArgb())
         End Using
     End Sub
 End Class

@@ -55,6 +55,16 @@ Public Class Plot2DTests
     End Sub
 
     <Fact>
+    Public Sub L7_TheVisorsSubGraphModeShowsThatPartThroughTheStorage()
+        Dim s As New Storage2DParseU With {.StrToParse = "x*j-3"}
+        V.Add(s, True)
+        V.SubGraphMode = SubGraphType.TModule
+        V.Redraw()
+        Assert.Equal(SubGraphType.TModule, s.SubGraphMode)
+        AllOnCurve(Curve(V.CurrentGraph), Function(x) Math.Sqrt(9 + x * x))
+    End Sub
+
+    <Fact>
     Public Sub L7_ChangesToTheStorageRedrawByThemselves()
         Dim s As New Storage2DParseU With {.StrToParse = "x"}
         V.Add(s, True)

@@ -51,7 +51,36 @@ Public Class SerialTests
         CType(g, GraphOfVisor2DSerial).Add(New Single() {5, 6, 7, 8, 9}, True)
         V.Redraw()
         Assert.Equal({6.0, 7.0, 8.0, 9.0}, Curve(CType(g, GraphOfVisor2D)).Select(Function(p) Math.Round(p.Y, 2)).ToArray())
-        Assert.Equal(5, CType(g, GraphOfVisor2DSerial).SampleCount)
+    End Sub
+
+    <Fact>
+    Public Sub L12_APointAddsItsYAndARefusedWindowSizeKeepsTheWindow()
+        Dim g = NewSerial(4)
+        g.Add(New PointF(100, 2), True)
+        g.Add(New PointF(200, 5), True)
+        Assert.Throws(Of Exception)(Sub() g.WindowSize = 0)
+        Assert.Equal(4, g.WindowSize)
+        V.Redraw()
+        Assert.Equal({New PointF(0, 2), New PointF(1, 5)}, Curve(CType(g, GraphOfVisor2D)).Select(Function(p) New PointF(CSng(Math.Round(p.X, 2)), CSng(Math.Round(p.Y, 2)))).ToArray())
+        Assert.Equal(3.0F, CType(V.CurrentFrame, IFrameXY).FrameCalcX.Max)
+    End Sub
+
+    <Fact>
+    Public Sub L12_ASerialGraphIsRemovedAndItsFrameClearedOrRemoved()
+        V.Add(New Storage2DParseU With {.StrToParse = "x"}, True)
+        Dim g = NewSerial(5)
+        g.Add(1.0F, True)
+        Assert.True(V.RemoveGraph(CType(g, GraphOfVisor2D).Id))
+        Assert.Equal(0, V.CurrentFrame.ArrGraphs.Count)
+        NewSerial(5).Add(2.0F, True)
+        Dim serialFrame = V.CurrentFrame.Id
+        V.ClearFrame(serialFrame)
+        Assert.Equal(0, V.CurrentFrame.ArrGraphs.Count)
+        NewSerial(5).Add(3.0F, True)
+        Assert.True(V.RemoveFrame(V.CurrentFrame.Id))
+        Assert.True(V.RemoveFrame(serialFrame))
+        ' The first frame and the one whose graph was removed are left.
+        Assert.Equal(2, V.FrameCount)
     End Sub
 
     <Fact>

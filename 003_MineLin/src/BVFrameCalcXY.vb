@@ -486,7 +486,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
     If MinTmp > 0 And MaxTmp > 0 Then
       CalcLinearValues(clsBVMathFunc.DeciBell(System.Math.Abs(MinTmp)), clsBVMathFunc.DeciBell(System.Math.Abs(MaxTmp)))
     Else
-      Diagnostics.Debugger.Break()
+      RaiseMessage("In Logaritmic Scales Minimum value must be grater than 0")
     End If
   End Sub
   ''' <summary>
@@ -500,7 +500,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
       PEscale = (intScreenMax - intScreenMin) / System.Math.Log10(MaxTmp / MinTmp)
       POriginOrdinate = intScreenMin - PEscale * clsBVMathFunc.Log10(MinTmp)
     Else
-      Diagnostics.Debugger.Break()
+      RaiseMessage("In Logaritmic Scales Minimum value must be grater than 0")
     End If
   End Sub
   Protected Overloads Sub CalcInternalValues(ByVal MinTmp As Single, ByVal MaxTmp As Single)

@@ -430,8 +430,13 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
     ''' The graph with this Id, whatever key it is stored under (the visor keys its graphs by
     ''' storage id), or Nothing.
     ''' </summary>
-    Protected Function GraphById(ByVal GraphId As Integer) As GraphOfVisor2D
-        Return Me.intArrGraphs.Values.Cast(Of GraphOfVisor2D)().FirstOrDefault(Function(g) g.Id = GraphId)
+    Public Function GraphById(ByVal GraphId As Integer) As GraphOfVisor2D
+        Dim A(Me.intArrGraphs.Count - 1) As GraphOfVisor2D
+        Me.intArrGraphs.Values.CopyTo(A, 0)
+        For i As Integer = 0 To A.GetUpperBound(0)
+            If A(i).Id = GraphId Then Return A(i)
+        Next i
+        Return Nothing
     End Function
 
     ''' <summary>

@@ -18,8 +18,9 @@ Public Class GraphOfVisor2DSerial
         Set(ByVal Value As Integer)
             ' ScaleX may still be Nothing here. Its point count then has to be set when the scale
             ' is assigned. Sample position j of the window lies at j on the X scale.
-            intWindowSize = Value
+            ' The scale refuses a count of 0 or less before the window takes it.
             If Not ScaleX Is Nothing Then ScaleX.NumberOfPoints = Value : ScaleX.Reset(0, Value - 1)
+            intWindowSize = Value
         End Set
     End Property
 
@@ -108,12 +109,11 @@ Public Class GraphOfVisor2DSerial
         Next
     End Sub
 
+    ''' <summary>
+    ''' The point's Y is the next sample; its place on X is the window's.
+    ''' </summary>
     Public Overloads Sub Add(ByVal p As System.Drawing.PointF, ByVal Real As Boolean) Implements IGraphOfVisorSerial.Add
-        If ScaleUsage = EGraphCreation.InternalScale Then
-            ScaleY.StorageMax(p.Y)
-            ScaleX.StorageMax(p.X)
-        End If
-        System.Diagnostics.Debugger.Break()
+        Add(p.Y, Real)
     End Sub
 
 End Class

@@ -102,7 +102,8 @@ Public Class LaplaceSystemCalc
 
     ''' <summary>
     ''' First tries an exact match through ArrayList.Contains. Only if that fails and
-    ''' ErrorMargin &gt; 0 does it take the first entry that LTools.CompareRange accepts. At
+    ''' ErrorMargin &gt; 0 does it take the first entry of the same kind (pole or zero) that
+    ''' LTools.CompareRange accepts. At
     ''' most one entry is removed. When nothing matches it returns False and raises no event.
     ''' </summary>
     Public Function Remove(ByVal SingValue As MineLin.Singularity) As Boolean
@@ -114,7 +115,7 @@ Public Class LaplaceSystemCalc
             If LTools.ErrorMargin > 0 Then
                 For sing As Integer = 0 To ArrSing.Count - 1
                     Dim Sing2Compare As MineLin.Singularity = CType(ArrSing(sing), MineLin.Singularity)
-                    If LTools.CompareRange(Sing2Compare, SingValue) Then
+                    If Sing2Compare.SingularitieType = SingValue.SingularitieType And LTools.CompareRange(Sing2Compare, SingValue) Then
                         ' Removing inside the For loop is only sound because the method
                         ' returns straight after.
                         ArrSing.Remove(Sing2Compare)
@@ -160,6 +161,8 @@ Public Class LaplaceSystemCalc
 
             Dim objSing As Singularity = CType(ArrSing(sing), MineLin.Singularity) ' Current Singularity
             obComp = objMath.ComplexBin2Pol(S.real - objSing.SingValue.real, S.imaginario - objSing.SingValue.imaginario)
+            ' Each factor's angle is taken in (-pi, pi], so the summed phase runs continuously.
+            If obComp.Angulo > PI Then obComp.Angulo = CSng(obComp.Angulo - 2 * PI)
             ' We follow the plan of change of coordenats of S-Z (s-Sing)
 
             ' Along this example, we need to ponder every angle, those values are when we read them, Angulo = 0
@@ -182,9 +185,8 @@ Public Class LaplaceSystemCalc
         objComSum.Modulo *= ctek.modulo
         objComSum.Angulo += ctek.angulo
 
-        ' Written through the polar setter of the return value, which stores it in that
-        ' value's current form.
-        Calc.polar = objComSum
+        ' Kept in polar form, so the angle is the summed phase.
+        Return New ComplexUndefinied(objComSum)
     End Function
 
     ''' <summary>

@@ -256,8 +256,8 @@ Public Class Storage2DBodeU
         Else
             For i = 0 To intNumberOfPoints
                 ArrayX(i).real = dY * i + intLocalMin
-                ArrayValue(i).ConvertTo(ETypeOfComplex.Polar, True)
-                ArrayValue(i).binomical = objConstelation.Calc(New ComplexBinomical(0, ArrayX(i).real))
+                ' The polar result keeps the phase that Calc summed.
+                ArrayValue(i) = objConstelation.Calc(New ComplexUndefinied(0, ArrayX(i).real))
                 intScaleReal.StorageMax(ArrayValue(i).modulo)
                 intScaleImag.StorageMax(ArrayValue(i).angulo)
             Next i
@@ -289,7 +289,7 @@ Public Class Storage2DBodeU
         Else
             For i = 0 To ArrayX.GetUpperBound(0)
                 ArrayX(i).real = intLocalMin * Math.Pow(10, (dY * i))
-                ArrayValue(i).binomical = objConstelation.Calc(New ComplexBinomical(0, ArrayX(i).real))
+                ArrayValue(i) = objConstelation.Calc(New ComplexUndefinied(0, ArrayX(i).real))
                 intScaleReal.StorageMax(ArrayValue(i).modulo)
                 intScaleImag.StorageMax(ArrayValue(i).angulo)
             Next i

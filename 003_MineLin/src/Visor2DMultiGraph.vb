@@ -166,7 +166,8 @@ Public Class Visor2DMultiGraph
         End Get
         Set(ByVal value As SubGraphType)
             intGraphN.TypeOfSubGraph = value
-
+            ' The storage samples that part, and its OnDataChanged redraws the graph.
+            If intGraphN.ObjStorage IsNot Nothing Then intGraphN.ObjStorage.SubGraphMode = value
         End Set
     End Property
 
@@ -342,15 +343,13 @@ Public Class Visor2DMultiGraph
 
         Graph = FindGraph(IdGraph)
         If Graph IsNot Nothing Then
-
-            With Graph
-                intStorage2d = Graph.ObjStorage
-                RemoveHandler intStorage2d.OnDataChanged, AddressOf Me.StorageChanged
-            End With
-            CType(ArrFrames(Graph.FrameId), IFrameOfVisor).ArrGraphs.Remove(intStorage2d.Id)
-            HshTblIDSto2IdFrm.Remove(intStorage2d.Id)
-            HshTblIdGrp2IdFrm.Remove(IdGraph)
-            If Graph Is intGraphN Then intGraphN = Nothing
+            ' A frame keys a graph by its storage's id, a serial graph (no storage) by its own.
+            If Graph.ObjStorage Is Nothing Then
+                CType(ArrFrames(Graph.FrameId), IFrameOfVisor).ArrGraphs.Remove(Graph.Id)
+            Else
+                CType(ArrFrames(Graph.FrameId), IFrameOfVisor).ArrGraphs.Remove(Graph.ObjStorage.Id)
+            End If
+            ForgetGraph(Graph)
 
             Return True
         Else
@@ -389,17 +388,26 @@ Public Class Visor2DMultiGraph
             Exit Sub
         End If
         Dim Frame As IFrameOfVisor = ArrFrames(IdFrame)
-        For Each Graph In Frame.ArrGraphs.Values.Cast(Of GraphOfVisor2D)().ToArray()
-            With Graph
-                intStorage2d = Graph.ObjStorage
-                RemoveHandler intStorage2d.OnDataChanged, AddressOf Me.StorageChanged
-            End With
-            HshTblIDSto2IdFrm.Remove(intStorage2d.Id)
-            HshTblIdGrp2IdFrm.Remove(Graph.Id)
-            If Graph Is intGraphN Then intGraphN = Nothing
+        Dim A(Frame.ArrGraphs.Count - 1) As GraphOfVisor2D
+        Frame.ArrGraphs.Values.CopyTo(A, 0)
+        For Each Graph In A
+            ForgetGraph(Graph)
         Next
         Frame.ArrGraphs.Clear()
         Frame.Redraw()
+    End Sub
+
+    ''' <summary>
+    ''' Forgets a graph: its storage's change handler and its entries in the id maps. A serial
+    ''' graph has no storage.
+    ''' </summary>
+    Protected Sub ForgetGraph(ByVal Graph As GraphOfVisor2D)
+        If Graph.ObjStorage IsNot Nothing Then
+            RemoveHandler Graph.ObjStorage.OnDataChanged, AddressOf Me.StorageChanged
+            HshTblIDSto2IdFrm.Remove(Graph.ObjStorage.Id)
+        End If
+        HshTblIdGrp2IdFrm.Remove(Graph.Id)
+        If Graph Is intGraphN Then intGraphN = Nothing
     End Sub
 
     ''' <summary>
@@ -518,12 +526,11 @@ Public Class Visor2DMultiGraph
     End Function
 
     ''' <summary>
-    ''' The graph with this Id in any frame (frames key their graphs by storage id), or Nothing.
+    ''' The graph with this Id in any frame, or Nothing.
     ''' </summary>
     Protected Function FindGraph(ByVal GraphId As Integer) As GraphOfVisor2D
         If Not HshTblIdGrp2IdFrm.ContainsKey(GraphId) Then Return Nothing
-        Dim Frame As IFrameOfVisor = ArrFrames(HshTblIdGrp2IdFrm(GraphId))
-        Return Frame.ArrGraphs.Values.Cast(Of GraphOfVisor2D)().FirstOrDefault(Function(g) g.Id = GraphId)
+        Return CType(ArrFrames(HshTblIdGrp2IdFrm(GraphId)), Frame2DXYBase).GraphById(GraphId)
     End Function
 
 #Region "Add"
@@ -775,13 +782,19 @@ Public Class Visor2DMultiGraph
                 If frameNumber <> intFrameN.Id Then
                     intFrameN = ArrFrames(frameNumber)
                 End If
-                intGraphN = intFrameN.ArrGraphs.GetValue(intStorage2d.Id)
+                ' The graph stays in its frame, so the frame's ranges see all it holds.
+                intGraphN = intFrameN.ArrGraphs(intStorage2d.Id)
 
                 ' Clearing is required because ConstructArrayPoints only appends.
                 intGraphN.ArrayLines.Clear()
 
                 intGraphN.ArrayLinesI.Clear()
                 intGraphN.TypeOfSubGraph = intStorage2d.SubGraphMode
+                If TypeOf intGraphN Is GraphOfVisor2DwSing And TypeOf intStorage2d Is IStorageSing Then
+                    ' The pole/zero map shows the constellation as it is now.
+                    DirectCast(intGraphN, GraphOfVisor2DwSing).ArraySings.Clear()
+                    DirectCast(intGraphN, GraphOfVisor2DwSing).Add(DirectCast(intStorage2d, IStorageSing).Constelation.ReadConstelation)
+                End If
             Else
                 Debugger.Break()
             End If
@@ -827,10 +840,8 @@ Public Class Visor2DMultiGraph
                 Debugger.Break()
             End If
 
+            ' This places every graph of the frame, the changed one included.
             Me.UpdatePointsArrays()
-
-            Me.ConstructArrayPoints(intGraphN, intStorage2d.ScaleX)
-
 
             intFrameN.ArrGraphs.UpdateValue(intStorage2d.Id, intGraphN, True)
             ArrFrames.UpdateValue(intGraphN.FrameId, intFrameN, True)
@@ -873,6 +884,7 @@ Public Class Visor2DMultiGraph
             Serial.ScaleUsage = GraphOfVisor2D.EGraphCreation.InternalScale
             Serial.WindowSize = Serial.WindowSize
             intFrameN.ArrGraphs.Add(Serial.Id, Serial)
+            HshTblIdGrp2IdFrm.UpdateValue(Serial.Id, intFrameN.Id, True)
             intEngineState = EEngineState.EReady
         Else
             Me.CreateGraph()
@@ -1324,7 +1336,9 @@ Public Class Visor2DMultiGraph
     End Sub
 
     Public Function GetImage(ByVal GraphId As Integer) As System.Drawing.Image
-        Return CType(intFrameN, IGetBitmap).GetPreviewImage(GraphId)
+        ' The graph's own frame draws it, whichever frame is current.
+        If Not HshTblIdGrp2IdFrm.ContainsKey(GraphId) Then Return CType(intFrameN, IGetBitmap).GetPreviewImage(GraphId)
+        Return CType(ArrFrames(HshTblIdGrp2IdFrm(GraphId)), IGetBitmap).GetPreviewImage(GraphId)
     End Function
 
     Public Function GetImage() As System.Drawing.Image
