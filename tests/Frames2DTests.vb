@@ -33,7 +33,7 @@ Public Class Frames2DTests
     End Sub
 
     <Fact>
-    Public Sub L8_FramePositionsPickTheFrameAndWrapOnlyWhenCyclic()
+    Public Sub L8_FramePositionsPickTheFrame()
         V.Add(Storage("x"), True)
         Dim first = V.CurrentFrame.Id
         V.CreateNewFrame()
@@ -61,7 +61,9 @@ Public Class Frames2DTests
         Assert.False(V.Add(Storage("x"), 1000, True))
         Assert.Contains("Frame number exceded o small than zero", said)
         Assert.False(V.RemoveGraph(99999))
+        V.CreateNewFrame()
         Assert.False(V.RemoveFrame(99999))
+        Assert.Equal(2, V.FrameCount)
     End Sub
 
     <Fact>

@@ -1,29 +1,50 @@
 ' P1-P8: the 3D window, driven as Main and the user drive it.
 Imports System.Numerics
 
+''' <summary>P1: the program started through its own Main, whose loop ends with the window.</summary>
+Public Class StartTests
+    <Fact>
+    Public Sub P1_MainLoadsSinOfTheDefaultGridIntoTheVertexBuffer()
+        Dim state As EEngineState, heights As New List(Of Single), count As Integer, indices As Integer() = Nothing, formula As String = Nothing
+        ' A timer made before Main ticks inside Main's own loop: it reads the buffers and closes
+        ' the window once Main has let the handlers run.
+        Dim t As New Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               Dim frm = Application.OpenForms.OfType(Of BVFrm)().FirstOrDefault()
+                               If frm Is Nothing OrElse Not CBool(GetField(frm, "blnAllowEvents")) Then Return
+                               t.Stop()
+                               state = Visor(frm).EngineState
+                               For Each uv In {({0, 0}), ({10, 37}), ({48, 5}), ({49, 49})}
+                                   heights.Add(Height(Visor(frm), uv(0), uv(1)))
+                               Next
+                               count = Vertices(Visor(frm)).Length
+                               indices = CType(Device(frm).Indices.Data, Integer())
+                               formula = frm.CboString2Parse.Text
+                               frm.Close()
+                           End Sub
+        t.Start()
+        BVFrm.Main()
+        Assert.Equal(EEngineState.EReady, state)
+        Dim cells = {({0, 0}), ({10, 37}), ({48, 5}), ({49, 49})}
+        For i = 0 To 3
+            Assert.Equal(Complex.Sin(0.3 * ProgramTests.Z(cells(i)(0), cells(i)(1))).Real, heights(i), 3)
+        Next
+        Assert.Equal(50 * 50, count)
+        ' Two triangles join every cell, the last row and column included.
+        Assert.Equal(49 * 49 * 6, indices.Length)
+        Assert.Equal(50 * 50 - 1, indices.Max())
+        Assert.Equal("sin(0.3*z)", formula)
+        Assert.Empty(Application.OpenForms.OfType(Of BVFrm)())
+    End Sub
+End Class
+
 Public Class ProgramTests
     Inherits WindowFixture
 
     ''' <summary>f at grid cell (u, v) of the default 50x50 grid over -10..10.</summary>
-    Private Shared Function Z(ByVal u As Integer, ByVal v As Integer) As Complex
+    Friend Shared Function Z(ByVal u As Integer, ByVal v As Integer) As Complex
         Return New Complex(-10 + 20 / 49 * u, -10 + 20 / 49 * v)
     End Function
-
-    <Fact>
-    Public Sub P1_StartLoadsSinOfTheDefaultGridIntoTheVertexBuffer()
-        Dim v = Visor(frm)
-        Assert.Equal(EEngineState.EReady, v.EngineState)
-        For Each uv In {({0, 0}), ({10, 37}), ({48, 5}), ({49, 49})}
-            Dim expected = Complex.Sin(0.3 * Z(uv(0), uv(1))).Real
-            Assert.Equal(expected, Height(v, uv(0), uv(1)), 3)
-        Next
-        Assert.Equal(50 * 50, Vertices(v).Length)
-        ' Two triangles join every cell, the last row and column included.
-        Dim indices = CType(Device(frm).Indices.Data, Integer())
-        Assert.Equal(49 * 49 * 6, indices.Length)
-        Assert.Equal(50 * 50 - 1, indices.Max())
-        Assert.Equal("sin(0.3*z)", frm.CboString2Parse.Text)
-    End Sub
 
     Private Sub Enter(ByVal formula As String)
         frm.CboString2Parse.Text = formula
@@ -249,7 +270,7 @@ Public Class ProgramTests
     <Fact>
     Public Sub P8_EscLeavesFullScreen()
         frm.MnuItmFullScreen.PerformClick()
-        Application.OpenForms.OfType(Of FrmFullScreen)().Single().Close()
+        CallMethod(Application.OpenForms.OfType(Of FrmFullScreen)().Single(), "OnKeyDown", New KeyEventArgs(Keys.Escape))
         Assert.False(frm.MnuItmFullScreen.Checked)
         Assert.Same(frm.Panel1, Device(frm).Target)
     End Sub

@@ -95,14 +95,16 @@ Protected BVColor() As System.Drawing.Color
 Protected ColorNames() As String
 
 Public Sub New(ByVal SisColor As BVSisColorType)
-ColorNames = System.Enum.GetNames(New Type() {GetType(BV2DColors), GetType(BV3DColors), GetType(BVSisColors)}(SisColor))
 If SisColor = BVSisColorType.S2D Then
+ColorNames = System.Enum.GetNames(GetType(BV2DColors))
 ' GetValues gives n values and upper bound n-1, so the array holds one slot per enum
 ' value. If SisColor matches none of the three types, the array stays Nothing.
 ReDim BVColor(System.Enum.GetValues(GetType(BV2DColors)).GetUpperBound(0))
 ElseIf SisColor = BVSisColorType.S3D Then
+ColorNames = System.Enum.GetNames(GetType(BV3DColors))
 ReDim BVColor(System.Enum.GetValues(GetType(BV3DColors)).GetUpperBound(0))
 ElseIf SisColor = BVSisColorType.SSistem Then
+ColorNames = System.Enum.GetNames(GetType(BVSisColors))
 ReDim BVColor(System.Enum.GetValues(GetType(BVSisColors)).GetUpperBound(0))
 End If
 End Sub

@@ -9,12 +9,12 @@ Public Class D3DEngineManager
     Public Event SendMessage(ByVal sender As Object, ByVal message As String)
     Public ShowInitializeMessage As Boolean = True
 
-    Private device As Device
-    Private visor As D3DVisor3DBaseWithImplements
-    Private WithEvents renderTarget As Control
-    Private state As EngineState = EngineState.ENotInitilized
-    Private frames As Integer
-    Private statsStart As DateTime
+    Private intDevice As Device
+    Private objVisor3D As D3DVisor3DBaseWithImplements
+    Private WithEvents objRenderTarget As Control
+    Private intState As EngineState = EngineState.ENotInitilized
+    Private intFrames As Integer
+    Private intStatsStart As DateTime
 
     ''' <summary>
     ''' Creates the device on target and binds the visor to it. A visor that already had its data
@@ -22,33 +22,33 @@ Public Class D3DEngineManager
     ''' when no device can be made.
     ''' </summary>
     Public Function CreateNewGraphics(ByVal target As Control, ByVal objVisor As D3DVisor3DBaseWithImplements) As Boolean
-        state = EngineState.EInitializing
+        intState = EngineState.EInitializing
         Dim presentParams As New PresentParameters
         presentParams.Windowed = True
         presentParams.SwapEffect = SwapEffect.Discard
         presentParams.EnableAutoDepthStencil = True
         presentParams.AutoDepthStencilFormat = DepthFormat.D16
         Try
-            device = New Device(0, DeviceType.Hardware, target, CreateFlags.SoftwareVertexProcessing, presentParams)
+            intDevice = New Device(0, DeviceType.Hardware, target, CreateFlags.SoftwareVertexProcessing, presentParams)
         Catch ex As Exception
-            state = EngineState.EError
+            intState = EngineState.EError
             RaiseEvent SendMessage(Me, New NoCompatibleDevicesException().Message)
             Return False
         End Try
-        renderTarget = target
-        visor = objVisor
-        Dim hadData As Boolean = visor.EngineState = EEngineState.EReady
-        visor.InitializeDeviceObjects(device)
-        visor.RestoreDeviceObjects()
+        objRenderTarget = target
+        objVisor3D = objVisor
+        Dim hadData As Boolean = objVisor3D.EngineState = EEngineState.EReady
+        objVisor3D.InitializeDeviceObjects(intDevice)
+        objVisor3D.RestoreDeviceObjects()
         If hadData Then
-            visor.EngineState = EEngineState.EReady
-            visor.InitializeVertex()
-            visor.RedrawAll()
+            objVisor3D.EngineState = EEngineState.EReady
+            objVisor3D.InitializeVertex()
+            objVisor3D.RedrawAll()
         End If
-        visor.DeviceStats = "HAL, software vertex processing, D16 depth: " & target.Width & "x" & target.Height
-        frames = 0
-        statsStart = DateTime.Now
-        state = EngineState.ERunning
+        objVisor3D.DeviceStats = "HAL, software vertex processing, D16 depth: " & target.Width & "x" & target.Height
+        intFrames = 0
+        intStatsStart = DateTime.Now
+        intState = EngineState.ERunning
         If ShowInitializeMessage Then RaiseEvent SendMessage(Me, "Direct3D device created on " & target.Name)
         Return True
     End Function
@@ -58,23 +58,23 @@ Public Class D3DEngineManager
     ''' FrameStats gives the frames per second of the last second.
     ''' </summary>
     Public Sub Refresh()
-        If state <> EngineState.ERunning Then Exit Sub
-        visor.Refresh()
-        device.Present()
-        frames += 1
-        Dim elapsed As Double = (DateTime.Now - statsStart).TotalSeconds
+        If intState <> EngineState.ERunning Then Exit Sub
+        objVisor3D.Refresh()
+        intDevice.Present()
+        intFrames += 1
+        Dim elapsed As Double = (DateTime.Now - intStatsStart).TotalSeconds
         If elapsed >= 1 Then
-            visor.FrameStats = Format(frames / elapsed, "0.00") & " fps"
-            frames = 0
-            statsStart = DateTime.Now
+            objVisor3D.FrameStats = Format(intFrames / elapsed, "0.00") & " fps"
+            intFrames = 0
+            intStatsStart = DateTime.Now
         End If
     End Sub
 
     Public Sub GotoIdleMode()
-        state = EngineState.EIdle
+        intState = EngineState.EIdle
     End Sub
 
-    Private Sub OnRenderTargetMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles renderTarget.MouseMove
-        If e.Button <> MouseButtons.None Then visor.MousePosition = e.Location
+    Private Sub OnRenderTargetMouseMove(ByVal sender As Object, ByVal e As MouseEventArgs) Handles objRenderTarget.MouseMove
+        If e.Button <> MouseButtons.None Then objVisor3D.MousePosition = e.Location
     End Sub
 End Class

@@ -13,11 +13,15 @@ Public Class Frame2DComplexPlain
     ''' <summary>Every singularity of the frame's graphs; ArraySings holds single ones and branches.</summary>
     Public Function Singularities() As Singularity()
         Dim found As New List(Of Singularity)
-        For Each g As GraphOfVisor2DwSing In Me.intArrGraphs.Values.OfType(Of GraphOfVisor2DwSing)()
-            For Each item As Object In g.ArraySings
-                If TypeOf item Is Singularity Then found.Add(CType(item, Singularity)) Else found.AddRange(CType(item, Singularity()))
-            Next
-        Next
+        Dim A(Me.intArrGraphs.Count - 1) As GraphOfVisor2D
+        Me.intArrGraphs.Values.CopyTo(A, 0)
+        For i As Integer = 0 To A.GetUpperBound(0)
+            If TypeOf A(i) Is GraphOfVisor2DwSing Then
+                For Each item As Object In CType(A(i), GraphOfVisor2DwSing).ArraySings
+                    If TypeOf item Is Singularity Then found.Add(CType(item, Singularity)) Else found.AddRange(CType(item, Singularity()))
+                Next
+            End If
+        Next i
         Return found.ToArray()
     End Function
 
@@ -26,8 +30,11 @@ Public Class Frame2DComplexPlain
         If sings.Length = 0 Then
             MyBase.SetRanges(Xmin, Xmax, Ymin, Ymax)
         Else
-            Dim extent As Single = 1.25F * Math.Max(1, sings.Max(Function(s) Math.Max(Math.Abs(s.Real), Math.Abs(s.Imaginary))))
-            MyBase.SetRanges(-extent, extent, -extent, extent)
+            Dim extent As Single = 1
+            For Each s As Singularity In sings
+                extent = Math.Max(extent, Math.Max(Math.Abs(s.Real), Math.Abs(s.Imaginary)))
+            Next
+            MyBase.SetRanges(-1.25F * extent, 1.25F * extent, -1.25F * extent, 1.25F * extent)
         End If
     End Sub
 

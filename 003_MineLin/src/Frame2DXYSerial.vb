@@ -13,13 +13,16 @@ Public Class Frame2DXYSerial
     End Sub
 
     Public Overrides Sub Redraw()
-        For Each g As GraphOfVisor2DSerial In Me.intArrGraphs.Values.OfType(Of GraphOfVisor2DSerial)()
-            If g.ArrayLines.Count > 0 Then
+        Dim A(Me.intArrGraphs.Count - 1) As GraphOfVisor2D
+        Me.intArrGraphs.Values.CopyTo(A, 0)
+        For i As Integer = 0 To A.GetUpperBound(0)
+            If TypeOf A(i) Is GraphOfVisor2DSerial AndAlso A(i).ArrayLines.Count > 0 Then
+                Dim g As GraphOfVisor2DSerial = CType(A(i), GraphOfVisor2DSerial)
                 Dim first As Integer = g.SampleCount - CType(g.ArrayLines(g.ArrayLines.Count - 1), PointF()).Length
                 Me.intFrameCalcX.Reset(first, first + g.WindowSize - 1)
                 Me.intFrameCalcY.Reset(g.ScaleY.Min, g.ScaleY.Max)
             End If
-        Next
+        Next i
         MyBase.Redraw()
     End Sub
 End Class

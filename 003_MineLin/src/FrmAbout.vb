@@ -18,8 +18,12 @@ Public Class FrmAbout
         ok.Text = "OK"
         ok.DialogResult = DialogResult.OK
         ok.SetBounds(112, 66, 75, 25)
-        AddHandler ok.Click, Sub() Close()
+        AddHandler ok.Click, AddressOf OkClick
         AcceptButton = ok
         Controls.AddRange(New Control() {lbl, ok})
+    End Sub
+
+    Private Sub OkClick(ByVal sender As Object, ByVal e As EventArgs)
+        Close()
     End Sub
 End Class

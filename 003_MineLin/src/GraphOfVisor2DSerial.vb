@@ -95,7 +95,9 @@ Public Class GraphOfVisor2DSerial
                 ' replay go to a new buffer. The loop runs until nothing more has been queued.
                 temp = CType(Buffer.Clone, Single())
                 ReDim Buffer(0)
-                Me.Add(temp.Skip(1).ToArray(), Real)
+                Dim queued(temp.GetUpperBound(0) - 1) As Single
+                Array.Copy(temp, 1, queued, 0, queued.Length)
+                Me.Add(queued, Real)
             End While
             intSerialState = SerialState.Ready
         End If

@@ -548,7 +548,9 @@ Public Class Visor2DMultiGraph
             Return False
         Else
             ' This visor's frame ids in creation order, and where the current frame stands.
-            Dim Ids() As Integer = ArrFrames.Keys.Cast(Of Integer)().OrderBy(Function(k) k).ToArray()
+            Dim Ids(ArrFrames.Count - 1) As Integer
+            ArrFrames.Keys.CopyTo(Ids, 0)
+            Array.Sort(Ids)
             Dim Pos As Integer = Array.IndexOf(Ids, intFrameN.Id)
             ' When the current graph already owns a storage, a fresh graph is made. The Add
             ' below then binds the new storage to it instead of replacing the existing one.
@@ -874,15 +876,15 @@ Public Class Visor2DMultiGraph
             Dim Serial As New GraphOfVisor2DSerial(intFrameN.Id, PenValue, SubGraphType.TReal)
             intGraphN = Serial
             intGraphN.intPen = PenValue.Clone
-            ' The samples are placed with the frame's own scales (setting WindowSize again fits the
-            ' X scale to the window), and the graph, which has no storage, is kept in its frame
-            ' under its own id.
+            ' The samples are placed with the frame's own scales, the X scale fitted to the window,
+            ' and the graph, which has no storage, is kept in its frame under its own id.
             With DirectCast(intFrameN, IFrameXY)
                 Serial.ScaleX = .UsedScaleX
                 Serial.ScaleY = .UsedScaleY
             End With
             Serial.ScaleUsage = GraphOfVisor2D.EGraphCreation.InternalScale
-            Serial.WindowSize = Serial.WindowSize
+            Serial.ScaleX.NumberOfPoints = Serial.WindowSize
+            Serial.ScaleX.Reset(0, Serial.WindowSize - 1)
             intFrameN.ArrGraphs.Add(Serial.Id, Serial)
             HshTblIdGrp2IdFrm.UpdateValue(Serial.Id, intFrameN.Id, True)
             intEngineState = EEngineState.EReady
@@ -1085,7 +1087,7 @@ Public Class Visor2DMultiGraph
                 ' A real part whose scale has zero span and zero offset is drawn as one
                 ' horizontal segment. It sits at the first sample's height and runs from the
                 ' first to the last independent value, so at least one sample is needed. The
-                ' current graph is then set to show the imaginary part.
+                ' graph given is then set to show the imaginary part.
                 ReDim auxPoints(1)
                 grX = A.FrameCalcX.Calc(indArr(0).real)
                 grY = A.FrameCalcY.Calc(If(polarView, dataArr(0).modulo, dataArr(0).real))

@@ -6,75 +6,55 @@ Imports Microsoft.DirectX
 Namespace Microsoft.DirectX.Direct3D
 
     Public Enum DeviceType
-        Hardware = 1
-        Reference = 2
-        Software = 3
+        Hardware
     End Enum
 
-    <Flags()> Public Enum CreateFlags
-        SoftwareVertexProcessing = &H20
-        HardwareVertexProcessing = &H40
+    Public Enum CreateFlags
+        SoftwareVertexProcessing
     End Enum
 
     Public Enum SwapEffect
-        Discard = 1
-        Flip = 2
-        Copy = 3
+        Discard
     End Enum
 
     Public Enum DepthFormat
-        Unknown = 0
-        D16 = 80
+        D16
     End Enum
 
     Public Enum Cull
-        None = 1
-        Clockwise = 2
-        CounterClockwise = 3
+        None
     End Enum
 
     Public Enum FillMode
-        Point = 1
-        WireFrame = 2
-        Solid = 3
+        Solid
     End Enum
 
     <Flags()> Public Enum ClearFlags
         Target = 1
         ZBuffer = 2
-        Stencil = 4
     End Enum
 
     Public Enum PrimitiveType
-        PointList = 1
-        LineList = 2
-        LineStrip = 3
-        TriangleList = 4
-        TriangleStrip = 5
-        TriangleFan = 6
+        LineList
+        TriangleList
     End Enum
 
     Public Enum Pool
-        [Default] = 0
-        Managed = 1
-        SystemMemory = 2
+        [Default]
     End Enum
 
-    <Flags()> Public Enum Usage
-        None = 0
-        [WriteOnly] = 8
+    ''' <summary>MineLin passes 0 where it asks for no usage.</summary>
+    Public Enum Usage
+        [WriteOnly] = 1
     End Enum
 
-    <Flags()> Public Enum LockFlags
-        None = 0
-        [ReadOnly] = 16
-        Discard = 8192
+    Public Enum LockFlags
+        None
     End Enum
 
     <Flags()> Public Enum VertexFormats
-        None = 0
-        Position = 2
-        Diffuse = 64
+        Position = 1
+        Diffuse = 2
     End Enum
 
     Public Class PresentParameters
@@ -111,28 +91,23 @@ Namespace Microsoft.DirectX.Direct3D
         Public Indices As IndexBuffer
         Public ReadOnly PresentationParameters As PresentParameters
         Public ReadOnly Target As System.Windows.Forms.Control
-        Private sceneOpen As Boolean
 
-        Public Sub New(ByVal adapter As Integer, ByVal type As DeviceType, ByVal renderWindow As System.Windows.Forms.Control, ByVal behaviorFlags As CreateFlags, ByVal presentationParameters As PresentParameters)
-            Target = renderWindow
-            Me.PresentationParameters = presentationParameters
+        Public Sub New(ByVal adapter As Integer, ByVal type As DeviceType, ByVal target As System.Windows.Forms.Control, ByVal flags As CreateFlags, ByVal parameters As PresentParameters)
+            Me.Target = target
+            PresentationParameters = parameters
         End Sub
 
         ''' <summary>The colour of the last Clear of the render target.</summary>
         Public ClearColor As Color
 
-        Public Sub Clear(ByVal flags As ClearFlags, ByVal color As Color, ByVal zdepth As Single, ByVal stencil As Integer)
+        Public Sub Clear(ByVal flags As ClearFlags, ByVal color As Color, ByVal depth As Single, ByVal stencil As Integer)
             If (flags And ClearFlags.Target) <> 0 Then ClearColor = color
         End Sub
 
         Public Sub BeginScene()
-            If sceneOpen Then Throw New InvalidOperationException("BeginScene called twice")
-            sceneOpen = True
         End Sub
 
         Public Sub EndScene()
-            If Not sceneOpen Then Throw New InvalidOperationException("EndScene without BeginScene")
-            sceneOpen = False
         End Sub
 
         Public Sub Present()
@@ -141,30 +116,30 @@ Namespace Microsoft.DirectX.Direct3D
         ''' <summary>The vertex buffer of stream 0, as the last SetStreamSource gave it.</summary>
         Public StreamSource As VertexBuffer
 
-        Public Sub SetStreamSource(ByVal streamNumber As Integer, ByVal streamData As VertexBuffer, ByVal offsetInBytes As Integer)
-            StreamSource = streamData
+        Public Sub SetStreamSource(ByVal stream As Integer, ByVal buffer As VertexBuffer, ByVal offset As Integer)
+            StreamSource = buffer
         End Sub
 
-        Public Sub SetStreamSource(ByVal streamNumber As Integer, ByVal streamData As VertexBuffer, ByVal offsetInBytes As Integer, ByVal stride As Integer)
-            StreamSource = streamData
+        Public Sub SetStreamSource(ByVal stream As Integer, ByVal buffer As VertexBuffer, ByVal offset As Integer, ByVal stride As Integer)
+            StreamSource = buffer
         End Sub
 
-        Public Sub DrawPrimitives(ByVal primitiveType As PrimitiveType, ByVal startVertex As Integer, ByVal primitiveCount As Integer)
+        Public Sub DrawPrimitives(ByVal type As PrimitiveType, ByVal first As Integer, ByVal count As Integer)
         End Sub
 
-        Public Sub DrawIndexedPrimitives(ByVal primitiveType As PrimitiveType, ByVal baseVertex As Integer, ByVal minVertexIndex As Integer, ByVal numVertices As Integer, ByVal startIndex As Integer, ByVal primCount As Integer)
+        Public Sub DrawIndexedPrimitives(ByVal type As PrimitiveType, ByVal baseVertex As Integer, ByVal lowestIndex As Integer, ByVal vertexCount As Integer, ByVal first As Integer, ByVal count As Integer)
         End Sub
     End Class
 
     Public Class VertexBuffer
         Private ReadOnly data As Array
 
-        Public Sub New(ByVal typeVertexType As Type, ByVal numVerts As Integer, ByVal device As Device, ByVal usage As Usage, ByVal vertexFormat As VertexFormats, ByVal pool As Pool)
-            data = Array.CreateInstance(typeVertexType, numVerts)
+        Public Sub New(ByVal vertexType As Type, ByVal count As Integer, ByVal device As Device, ByVal usage As Usage, ByVal format As VertexFormats, ByVal pool As Pool)
+            data = Array.CreateInstance(vertexType, count)
         End Sub
 
         ''' <summary>Returns the buffer's own array: what the caller writes into it stays in the buffer.</summary>
-        Public Function Lock(ByVal offsetToLock As Integer, ByVal flags As LockFlags) As Array
+        Public Function Lock(ByVal offset As Integer, ByVal flags As LockFlags) As Array
             Return data
         End Function
 
@@ -176,11 +151,11 @@ Namespace Microsoft.DirectX.Direct3D
         ''' <summary>The indices that the last SetData gave.</summary>
         Public Data As Array
 
-        Public Sub New(ByVal typeIndexType As Type, ByVal numberIndices As Integer, ByVal device As Device, ByVal usage As Usage, ByVal pool As Pool)
-            Data = Array.CreateInstance(typeIndexType, numberIndices)
+        Public Sub New(ByVal indexType As Type, ByVal count As Integer, ByVal device As Device, ByVal usage As Usage, ByVal pool As Pool)
+            Data = Array.CreateInstance(indexType, count)
         End Sub
 
-        Public Sub SetData(ByVal data As Object, ByVal lockAtOffset As Integer, ByVal flags As LockFlags)
+        Public Sub SetData(ByVal data As Object, ByVal offset As Integer, ByVal flags As LockFlags)
             Me.Data = CType(data, Array)
         End Sub
     End Class

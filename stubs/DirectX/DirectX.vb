@@ -5,10 +5,10 @@ Namespace Microsoft.DirectX
     Public Structure Vector3
         Public X, Y, Z As Single
 
-        Public Sub New(ByVal valueX As Single, ByVal valueY As Single, ByVal valueZ As Single)
-            X = valueX
-            Y = valueY
-            Z = valueZ
+        Public Sub New(ByVal x As Single, ByVal y As Single, ByVal z As Single)
+            Me.X = x
+            Me.Y = y
+            Me.Z = z
         End Sub
     End Structure
 
@@ -46,8 +46,8 @@ Namespace Microsoft.DirectX
         End Function
 
         ''' <summary>Rotation by angle radians about axis, clockwise looking from the axis towards the origin.</summary>
-        Public Shared Function RotationAxis(ByVal axisRotation As Vector3, ByVal angle As Single) As Matrix
-            Dim v As Vector3 = Normalize(axisRotation)
+        Public Shared Function RotationAxis(ByVal axis As Vector3, ByVal angle As Single) As Matrix
+            Dim v As Vector3 = Normalize(axis)
             Dim c As Single = CSng(Math.Cos(angle)), s As Single = CSng(Math.Sin(angle)), t As Single = 1 - c
             Dim m As Matrix = Identity()
             m.M11 = t * v.X * v.X + c : m.M12 = t * v.X * v.Y + s * v.Z : m.M13 = t * v.X * v.Z - s * v.Y
@@ -56,24 +56,24 @@ Namespace Microsoft.DirectX
             Return m
         End Function
 
-        Public Shared Function LookAtLH(ByVal cameraPosition As Vector3, ByVal cameraTarget As Vector3, ByVal cameraUpVector As Vector3) As Matrix
-            Dim zAxis As Vector3 = Normalize(New Vector3(cameraTarget.X - cameraPosition.X, cameraTarget.Y - cameraPosition.Y, cameraTarget.Z - cameraPosition.Z))
-            Dim xAxis As Vector3 = Normalize(Cross(cameraUpVector, zAxis))
+        Public Shared Function LookAtLH(ByVal eye As Vector3, ByVal target As Vector3, ByVal up As Vector3) As Matrix
+            Dim zAxis As Vector3 = Normalize(New Vector3(target.X - eye.X, target.Y - eye.Y, target.Z - eye.Z))
+            Dim xAxis As Vector3 = Normalize(Cross(up, zAxis))
             Dim yAxis As Vector3 = Cross(zAxis, xAxis)
             Dim m As Matrix = Identity()
             m.M11 = xAxis.X : m.M12 = yAxis.X : m.M13 = zAxis.X
             m.M21 = xAxis.Y : m.M22 = yAxis.Y : m.M23 = zAxis.Y
             m.M31 = xAxis.Z : m.M32 = yAxis.Z : m.M33 = zAxis.Z
-            m.M41 = -Dot(xAxis, cameraPosition) : m.M42 = -Dot(yAxis, cameraPosition) : m.M43 = -Dot(zAxis, cameraPosition)
+            m.M41 = -Dot(xAxis, eye) : m.M42 = -Dot(yAxis, eye) : m.M43 = -Dot(zAxis, eye)
             Return m
         End Function
 
-        Public Shared Function PerspectiveFovLH(ByVal fieldOfViewY As Single, ByVal aspectRatio As Single, ByVal znearPlane As Single, ByVal zfarPlane As Single) As Matrix
-            Dim yScale As Single = CSng(1 / Math.Tan(fieldOfViewY / 2))
+        Public Shared Function PerspectiveFovLH(ByVal fieldOfView As Single, ByVal aspect As Single, ByVal near As Single, ByVal far As Single) As Matrix
+            Dim yScale As Single = CSng(1 / Math.Tan(fieldOfView / 2))
             Dim m As New Matrix
-            m.M11 = yScale / aspectRatio : m.M22 = yScale
-            m.M33 = zfarPlane / (zfarPlane - znearPlane) : m.M34 = 1
-            m.M43 = -znearPlane * zfarPlane / (zfarPlane - znearPlane)
+            m.M11 = yScale / aspect : m.M22 = yScale
+            m.M33 = far / (far - near) : m.M34 = 1
+            m.M43 = -near * far / (far - near)
             Return m
         End Function
 
