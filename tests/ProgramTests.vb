@@ -13,17 +13,21 @@ Public Class StartTests
                                Dim frm = Application.OpenForms.OfType(Of BVFrm)().FirstOrDefault()
                                If frm Is Nothing OrElse Not CBool(GetField(frm, "blnAllowEvents")) Then Return
                                t.Stop()
-                               state = Visor(frm).EngineState
-                               For Each uv In {({0, 0}), ({10, 37}), ({48, 5}), ({49, 49})}
-                                   heights.Add(Height(Visor(frm), uv(0), uv(1)))
-                               Next
-                               count = Vertices(Visor(frm)).Length
-                               indices = CType(Device(frm).Indices.Data, Integer())
-                               formula = frm.CboString2Parse.Text
-                               frm.Close()
+                               Try
+                                   state = Visor(frm).EngineState
+                                   For Each uv In {({0, 0}), ({10, 37}), ({48, 5}), ({49, 49})}
+                                       heights.Add(Height(Visor(frm), uv(0), uv(1)))
+                                   Next
+                                   count = Vertices(Visor(frm)).Length
+                                   indices = CType(Device(frm).Indices.Data, Integer())
+                                   formula = frm.CboString2Parse.Text
+                               Finally
+                                   frm.Close()
+                               End Try
                            End Sub
         t.Start()
         BVFrm.Main()
+        t.Dispose()
         Assert.Equal(EEngineState.EReady, state)
         Dim cells = {({0, 0}), ({10, 37}), ({48, 5}), ({49, 49})}
         For i = 0 To 3
