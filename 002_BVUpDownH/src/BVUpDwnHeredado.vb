@@ -300,6 +300,9 @@ Partial Public Class BVUpDwnHeredado
         BlnTyping = False
     End Sub
 
+    ''' <summary>
+    ''' Enter, or leaving the box after typing: the text is read again and shows the clamped value.
+    ''' </summary>
     Protected Overrides Sub ValidateEditText()
         UserEdit = False
         UpdateEditText()

@@ -271,6 +271,7 @@ Public Class D3DVisor3DU
             SU.ScaleY.ScreenMin = MinBufferValue
             objScale = SU.ScaleY
             If blnAutoResize Then intYScale = objScale.Scale
+            ' The plane's proportion follows the storage's ranges.
             objXYFactor.Reset(SU.StartX, SU.EndX, SU.StartY, SU.EndY) : PlaneXYIsProportional = blnPlaneXYProportional
             'SubGraph
             ' A part change reaches no up-down handler, so the up-downs are told of its scale.
@@ -593,9 +594,9 @@ Public Class D3DVisor3DU
     End Sub
 
     ''' <summary>
-    ''' The vertex at latestV + latestU * stride (the samples in a row) gets its height and colour from the same
-    ''' value. Real and modulus views read .real, the modulus after ConvertTo has turned the points
-    ''' to polar form; the other views read .imaginario.
+    ''' The vertex at latestV + latestU * stride (the samples in a row) gets its height and colour
+    ''' from the same value. Real and modulus views read .real, the modulus after ConvertTo has
+    ''' turned the points to polar form; the other views read .imaginario.
     ''' </summary>
     Protected Sub CreateVertexBufferValue(ByRef vb As VertexBuffer)
         Dim vertexBufferData As CustomVertex.PositionColored() = CType(vb.Lock(0, LockFlags.None), CustomVertex.PositionColored())
