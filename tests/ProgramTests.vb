@@ -71,15 +71,18 @@ Public Class ProgramTests
     <Fact>
     Public Sub P2_ABadFormulaShowsItsParseErrorAndStaysOutOfTheHistory()
         Dim before = Height(Visor(frm), 12, 34)
+        ' An empty formula ends as a bad one does, and the same formula as before runs again.
+        Enter("")
+        Assert.Equal("Error ENoString", frm.SttsBrMain.Panels(0).Text)
+        Assert.Equal(before, Height(Visor(frm), 12, 34))
+        Enter("sin(0.3*z)")
+        Assert.Equal("OK", frm.SttsBrMain.Panels(0).Text)
         Enter("sin(z")
         Assert.Equal(before, Height(Visor(frm), 12, 34))
         Assert.True(frm.ChkAutoScale.Checked)
         Assert.StartsWith("Error ", frm.SttsBrMain.Panels(0).Text)
         Assert.Equal("Error " & [Enum].GetName(GetType(TypeOfParseError), Storage(frm).ParseResult), frm.SttsBrMain.Panels(0).Text)
         Assert.DoesNotContain("sin(z", frm.CboString2Parse.Items.Cast(Of String)())
-        Enter("")
-        Assert.Equal("Error ENoString", frm.SttsBrMain.Panels(0).Text)
-        Assert.Equal(before, Height(Visor(frm), 12, 34))
     End Sub
 
     <Fact>

@@ -135,7 +135,8 @@ Public Class BVParse
         Set(ByVal Value As String)
             ' Assigning the same text does nothing, with no reparse and no event. A new text goes
             ' into str2Parse, the old one into str2ParseLast, and OpResult is set to Initialized
-            ' so the next read reparses. An empty text sets ENoString and throws.
+            ' so the next read reparses. An empty text is kept as a text that does not parse: it
+            ' sets ENoString and throws.
             If str2Parse <> Value Then
                 If Value <> "" Then
                     str2ParseLast = str2Parse
@@ -143,6 +144,8 @@ Public Class BVParse
                     OpResult = TypeOfParseError.Initialized
                     RaiseEvent OnEcuationChanged(Me, New ParseEventArgs(OpResult, OpCalcResult))
                 Else
+                    str2ParseLast = str2Parse
+                    str2Parse = Value
                     OpResult = TypeOfParseError.ENoString
                     Throw New Exception("Must specify a valid String")
                 End If
