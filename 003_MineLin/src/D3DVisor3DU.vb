@@ -219,8 +219,6 @@ Public Class D3DVisor3DU
                 If EngineState <> EEngineState.EWaitingForData Then
                     If blnSubGraphTypeChanged Or blnScaleChanged Or blnExternalDataChanged Then
                         FindMaxAndMin()
-
-                        intYScale = objScale.Scale
                         blnScaleChanged = False
                     End If
                     ' The scale fits the data shown, whatever set the scale before.
