@@ -29,7 +29,7 @@ Public Class BraleBexTests
     <Fact>
     Public Sub DecodeReadsTrailingZerosAndRefusesTextWithoutDigitsInBothCopies()
         Dim m As New MineLin.BraleBex
-        For Each pair In {("1.0k", 1000.0F), ("4.70k", 4700.0F), ("2.50k", 2500.0F)}
+        For Each pair In {("1.0k", 1000.0F), ("4.70k", 4700.0F), ("2.50k", 2500.0F), ("-4,7K", -4700.0F), ("-2,5K", -2500.0F)}
             Assert.Equal(pair.Item2, B.DecodeMultiplos(pair.Item1))
             Assert.Equal(pair.Item2, m.DecodeMultiplos(pair.Item1))
             Assert.False(B.BlnError Or m.BlnError, pair.Item1)

@@ -12,7 +12,7 @@ Public Class MathTests
 
     ''' <summary>
     ''' Each library function against System.Numerics: directly, or for the inverse functions by
-    ''' going back to z, since the library's angles run over 0..2*pi.
+    ''' going back to z, since their branches may differ from System.Numerics'.
     ''' </summary>
     Private Shared Sub CheckFunctions(ByVal direct As (String, Func(Of Complex, Complex), Func(Of Complex, Complex))(), ByVal inverses As (String, Func(Of Complex, Complex), Func(Of Complex, Complex))())
         For Each z In Zs
@@ -95,6 +95,19 @@ Public Class MathTests
             Near(expected, r3.Real, r3.Imaginario, "003 power " & zw(0))
         Next
         Assert.Equal(B.PointDescriptor.pZeroExpZero, m.ComplexExp(New B.ComplexBinomical, New B.ComplexBinomical).PointDescription)
+        Dim zp = m3.ComplexExp(New ComplexPolar With {.Modulo = 2, .Angulo = CSng(Math.PI / 3)}, New ComplexPolar With {.Modulo = 1.5, .Angulo = CSng(Math.PI / 4)})
+        Dim e = Complex.Pow(Complex.FromPolarCoordinates(2, Math.PI / 3), Complex.FromPolarCoordinates(1.5, Math.PI / 4))
+        Assert.Equal(e.Magnitude, zp.Modulo, 3)
+        Assert.Equal(e.Phase, zp.Angulo, 3)
+    End Sub
+
+    <Fact>
+    Public Sub L2_DifferencesGiveTheDerivativeWithItsSign()
+        Dim m As New BVMathFunctions
+        Dim d = m.complexDerivade(New ComplexBinomical(1, 1), New ComplexBinomical(1.2, 1.3), New ComplexBinomical(0.1, 0.1))
+        Near(New Complex(2, 3), d.Real, d.Imaginario, "complex")
+        Dim r = m.RealDerivade(1, 1.5, New ComplexBinomical(0.5, 0.25))
+        Near(New Complex(1, 2), r.Real, r.Imaginario, "real")
     End Sub
 
     <Fact>
@@ -144,6 +157,9 @@ Public Class MathTests
         Assert.Equal(4.7F, m.RoundNumber(4.7F, 2))
         Assert.Equal(4.7F, New BVMathFunctions().RoundNumber(4.7F, 2))
         Assert.Equal(1.23F, m.Decimales(1.234, 2), 4)
+        ' As RoundNumber, the digits after the first: 3666.8 keeps 366.
+        Assert.Equal(3660.0F, m.RoundMoreClose(3666.8F, 2))
+        Assert.Equal(-123.0F, New BVMathFunctions().RoundMoreClose(-123.45F, 2))
         ' Decibels are truncated to two decimals.
         Assert.Equal(20.0F, m.DeciBell(10))
         Assert.Equal(-6.02F, m.DeciBell(0.5), 1)
@@ -163,6 +179,10 @@ Public Class MathTests
         Next
         Dim m1 As New B.BVMathFunctions
         Assert.Equal(CSng(3 * Math.PI / 4), m1.CalcAngle(New B.ComplexBinomical With {.Real = -1, .Imaginario = 1}, True), 4)
+        ' Logarithms take the principal angle, so arctan(-1) is -pi/4 and arctan(1) pi/4.
+        Assert.Equal(CSng(-Math.PI / 4), m1.ComplexArcTan(New B.ComplexBinomical With {.Real = -1}).Real, 4)
+        Assert.Equal(CSng(-Math.PI / 4), New BVMathFunctions().ComplexArcTan(New ComplexBinomical(-1, 0)).Real, 4)
+        Assert.Equal(CSng(Math.PI / 4), New BVMathFunctions().ComplexArcTan(New ComplexBinomical(1, 0)).Real, 4)
     End Sub
 
     <Fact>

@@ -763,9 +763,9 @@ Public Class BVMathFunctions
         If Z1.Real <> 0 Or Z1.Imaginario <> 0 Then
             ComplexLn.Real = CSng(0.5 * Math.Log(Math.Pow(Z1.Real, 2) + _
                                 Math.Pow(Z1.Imaginario, 2)))
-            ' The imaginary part comes from CalcAngle with True, so it lies in [0, 2π): Ln(−i) has
-            ' imaginary part 3π/2, not −π/2.
-            ComplexLn.Imaginario = CalcAngle(Z1, True)
+            ' The imaginary part comes from CalcAngle with False, so it lies in (−π, π]: Ln(−i) has
+            ' imaginary part −π/2.
+            ComplexLn.Imaginario = CalcAngle(Z1, False)
         Else
             'indeterminado
             ComplexLn.Real = -intOverflow
@@ -1799,8 +1799,8 @@ Public Class BVMathFunctions
         Dim dcp, dOrder As Single
         dcp = Math.Abs(Value)
         dOrder = Order(dcp)
-        dcp = CSng(Int(dcp / Math.Pow(10, dOrder * NumberDigits)))
-        RoundMoreClose = CSng(dcp * Math.Pow(10, dOrder * NumberDigits))
+        dcp = CSng(Int(dcp / Math.Pow(10, dOrder - NumberDigits)))
+        RoundMoreClose = CSng(dcp * Math.Pow(10, dOrder - NumberDigits))
         If Value < 0 Then RoundMoreClose = -RoundMoreClose
     End Function
 

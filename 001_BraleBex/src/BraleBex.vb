@@ -154,7 +154,6 @@ Public Class BraleBex
             If CifrasSign > 0 Then
                 StrErr = Int(NumeroAbs * K) / K
             Else
-                Stop
                 StrErr = NumeroAbs * 10 / 10
             End If
             RetStr = StrErr

@@ -64,8 +64,8 @@ Public Class BVMathFunctions    'Math Error
    ''' </summary>
    Public Function complexDerivade(ByVal z1 As ComplexBinomical, ByVal Z1plusDz As ComplexBinomical, ByVal Dz As ComplexBinomical) As ComplexBinomical
         If Dz.Real <> 0 Or Dz.Imaginario <> 0 Then
-            If Dz.Real <> 0 Then complexDerivade.Real = (z1.Real - Z1plusDz.Real) / Dz.Real Else complexDerivade.Real = BVMathFunctions.intOverflow
-            If Dz.Imaginario <> 0 Then complexDerivade.Imaginario = (z1.Imaginario - Z1plusDz.Imaginario) / Dz.Imaginario Else complexDerivade.Imaginario = BVMathFunctions.intOverflow
+            If Dz.Real <> 0 Then complexDerivade.Real = (Z1plusDz.Real - z1.Real) / Dz.Real Else complexDerivade.Real = BVMathFunctions.intOverflow
+            If Dz.Imaginario <> 0 Then complexDerivade.Imaginario = (Z1plusDz.Imaginario - z1.Imaginario) / Dz.Imaginario Else complexDerivade.Imaginario = BVMathFunctions.intOverflow
         Else
             Stop
             Throw New Exception("Dz can't be Zero")
@@ -73,8 +73,8 @@ Public Class BVMathFunctions    'Math Error
     End Function
     Public Function RealDerivade(ByVal x1 As Single, ByVal x1plusDx As Single, ByVal Dz As ComplexBinomical) As ComplexBinomical
         If Dz.Real <> 0 Or Dz.Imaginario <> 0 Then
-            If Dz.Real <> 0 Then RealDerivade.Real = x1 / Dz.Real Else RealDerivade.Real = BVMathFunctions.intOverflow
-            If Dz.Imaginario <> 0 Then RealDerivade.Imaginario = (x1 - x1plusDx) / Dz.Imaginario Else RealDerivade.Imaginario = BVMathFunctions.intOverflow
+            If Dz.Real <> 0 Then RealDerivade.Real = (x1plusDx - x1) / Dz.Real Else RealDerivade.Real = BVMathFunctions.intOverflow
+            If Dz.Imaginario <> 0 Then RealDerivade.Imaginario = (x1plusDx - x1) / Dz.Imaginario Else RealDerivade.Imaginario = BVMathFunctions.intOverflow
         Else
             Stop
             Throw New Exception("Dz can't be Zero")
@@ -536,12 +536,12 @@ Public Class BVMathFunctions    'Math Error
     End Function
     ''' <summary>
     ''' If both parts lie within ±1e-30 the input counts as zero and gives -intOverflow with
-    ''' pOverflow, leaving Imaginario unset. Otherwise the angle is in [0, 2π).
+    ''' pOverflow, leaving Imaginario unset. Otherwise the angle is in (-π, π].
     ''' </summary>
     Public Function ComplexLn(ByVal Z1 As ComplexBinomical) As ComplexBinomical
         If System.Math.Abs(Z1.Real) > intInfinitecimal Or System.Math.Abs(Z1.Imaginario) > intInfinitecimal Then
             ComplexLn.Real = 0.5 * Math.Log(Math.Pow(Z1.Real, 2) + Math.Pow(Z1.Imaginario, 2))
-            ComplexLn.Imaginario = CalcAngle(Z1, True)
+            ComplexLn.Imaginario = CalcAngle(Z1, False)
         Else
             ComplexLn.Real = -BVMathFunctions.intOverflow
             ComplexLn.PointDescription = PointDescriptor.pOverflow
@@ -638,15 +638,14 @@ Public Class BVMathFunctions    'Math Error
     End Function
     Public Function ComplexExp(ByVal Z1 As ComplexPolar, ByVal Z2 As ComplexPolar) As ComplexPolar
         ' z^w=exp^ln(z)^w =Mod^ Exp^ Arg =exp^ln(Mod)w*exp^jArg*w=
-        '(Mod1^Mod2)*e^j(Ang1*Mod2)
-        Stop
+        '(Mod1^(Mod2*cos Ang2))*e^(-Mod2*sin Ang2*Ang1)*e^j(Ang1*Mod2*cos Ang2+Mod2*sin Ang2*ln Mod1)
         If Z1.Modulo > 0 Then
             If Z2.Modulo > 80 Then  'Para Evitar error en ComplexExp
                 ComplexExp.Modulo = intOverflow
             Else
-                ComplexExp.Modulo = Math.Pow(Z1.Modulo, Z2.Modulo)
+                ComplexExp.Modulo = Math.Pow(Z1.Modulo, Z2.Modulo * Math.Cos(Z2.Angulo)) * Math.Exp(-Z2.Modulo * Math.Sin(Z2.Angulo) * Z1.Angulo)
             End If
-            ComplexExp.Angulo = Z1.Angulo * Z2.Modulo
+            ComplexExp.Angulo = Z1.Angulo * Z2.Modulo * Math.Cos(Z2.Angulo) + Z2.Modulo * Math.Sin(Z2.Angulo) * Math.Log(Z1.Modulo)
         Else
             ComplexExp.Modulo = 0
         End If
@@ -1140,8 +1139,8 @@ Public Class BVMathFunctions    'Math Error
         Dim z, t, w As Single
         t = System.Math.Abs(Value)
         w = Order(t)
-        t = Int(t / 10 ^ (w * NumberDigits))
-        z = t * 10 ^ (w * NumberDigits)
+        t = Int(t / 10 ^ (w - NumberDigits))
+        z = t * 10 ^ (w - NumberDigits)
         If Value < 0 Then z = -z
         Return z
     End Function
