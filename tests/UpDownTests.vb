@@ -74,6 +74,14 @@ Public Class UpDownTests
         u.Value = 5
         u.UpButton()
         Assert.Equal(10.0F, u.Value)
+        u.StepType = BVUpDwnHeredado.TypeOfIncrement.SameOrder
+        u.Value = 0.5
+        u.DownButton()
+        Assert.True(u.Value < 0.5F)
+        u.Value = 150
+        u.DownButton()
+        Assert.Equal(100.0F, u.Value)
+        Assert.Equal(0.5F, CSng(CallMethod(New BVControlsMath, "UpDwnOctavas", 1.0F, False)))
     End Sub
 
     <Fact>

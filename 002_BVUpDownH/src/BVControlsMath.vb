@@ -148,9 +148,9 @@ Public Class BVControlsMath
             ElseIf Arriba = False And Valor = 1 Then
                 Return sglIncremento * (CLng(Valor) \ CLng(sglIncremento)) - sglIncremento
             ElseIf Arriba = False Then
-                ' When Valor lies between 0 and twice the step, the result is the step itself: 150
-                ' down gives 100.
-                If Math.Abs(Valor - sglIncremento) < sglIncremento Then
+                ' When Valor lies between the step and twice the step, the result is the step itself:
+                ' 150 down gives 100.
+                If Valor > sglIncremento And Valor < 2 * sglIncremento Then
                     Return sglIncremento
                 Else
                     Return sglIncremento * (CLng(Valor) \ CLng(sglIncremento)) - sglIncremento
@@ -301,7 +301,6 @@ Public Class BVControlsMath
         If Valor <> 0 Then
             dblValorOrden = Math.Log10(Math.Abs(Valor))
         Else
-            Stop
             dblValorOrden = 0
         End If
         If Arriba Then
@@ -313,14 +312,12 @@ Public Class BVControlsMath
                 dblValor = 5 * dblValor
             ElseIf dblValorOrden >= 1 Then
                 dblValor = 2 * dblValor
-            Else
-                Stop
             End If
         Else
             dblValor = 10 ^ (Int(dblValorOrden))
             dblValorOrden = Int(Valor * 10 / dblValor) / 10
             If dblValorOrden <= 1 Then
-                dblValor = Int(dblValor / 2)
+                dblValor = dblValor / 2
             ElseIf dblValorOrden <= 2 Then
                 dblValor = dblValor
             ElseIf dblValorOrden <= 5 Then
