@@ -56,6 +56,45 @@ Public Class ParseTests
         Assert.Equal(TypeOfParseError.ParseOk, p.ParseResult)
         Assert.Throws(Of Exception)(Sub() p.strToParse = "")
         Assert.Equal(TypeOfParseError.ENoString, p.ParseResult)
+        ' A variable name with a digit after it is refused, not parsed for ever.
+        Assert.Equal(BVParse.TypeOfFunction.fError, New BVParse().Parse("z2"))
+    End Sub
+
+    <Fact>
+    Public Sub L4_WholeParenthesesALoneParameterTheSameTextAgainAndDecimalCommas()
+        Dim p As New BVParse
+        Dim k As New Parameters With {.Name = "k"}
+        k.Value.real = 2
+        p.addParam(k)
+        For Each f In {("(z+1)", 4.0F), ("k", 2.0F), ("0.5", 0.5F)}
+            Assert.NotEqual(BVParse.TypeOfFunction.fError, p.Parse(f.Item1))
+            Assert.Equal(f.Item2, p.Calc(Bin(3, 1)).Real, 4)
+        Next
+        Assert.NotEqual(BVParse.TypeOfFunction.fError, p.Parse("0.5"))
+        Dim culture = Threading.Thread.CurrentThread.CurrentCulture
+        Try
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+            For Each f In {("2.5*z", 7.5F), ("0.5", 0.5F), ("z^1.5", CSng(3 ^ 1.5))}
+                p.Parse(f.Item1)
+                Assert.Equal(f.Item2, p.Calc(Bin(3, 0)).Real, 3)
+            Next
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub L4_TheIntegralAndThePolarPartsOfAValue()
+        Dim p As New BVParse("x*x")
+        p.Parse()
+        Dim area As Single
+        Assert.Equal(0, p.DoIntegral(Nothing, area, 2, 0, 100))
+        Assert.Equal(8 / 3.0F, area, 2)
+        p.strToParse = "real(z)+imag(z)"
+        p.Parse()
+        Dim r = p.Calc(New ComplexPolar With {.Modulo = 2, .Angulo = CSng(Math.PI * 5 / 4)})
+        Assert.Equal(CSng(2 * Math.Sqrt(2)), r.Modulo, 4)
+        Assert.Equal(CSng(Math.PI), r.Angulo, 4)
     End Sub
 
     <Fact>
@@ -68,6 +107,15 @@ Public Class ParseTests
         Assert.Equal((z * z).Real, a(3, 1).real, 3)
         s.SubGraphMode = SubGraphType.TImag
         Assert.Equal((z * z).Imaginary, s.DataArray(3, 1).imaginario, 3)
+        ' A grid that is reset is taken again; a parameter that is not there leaves the new
+        ' formula pending.
+        s.Reset()
+        Assert.Equal((z * z).Imaginary, s.DataArray(3, 1).imaginario, 3)
+        s.StrToParse = "2*z"
+        Assert.Equal(AddParamResult.NoAvailable, s.ModifyParam(New Parameters With {.Name = "q"}))
+        Assert.Equal(2 * z.Imaginary, s.DataArray(3, 1).imaginario, 3)
+        Dim k As New Parameters With {.Name = "k"}
+        Assert.Equal(AddParamResult.Added, s.addParam(k))
         s.GraphMode = GraphType.TwoVariablesXY
         s.StrToParse = "x-y"
         s.SubGraphMode = SubGraphType.TModule
@@ -83,6 +131,10 @@ Public Class ParseTests
         Assert.Equal(10.0F, a(0, 0).Real, 4)
         Assert.Equal(-10.0F, a(0, 0).Imaginario, 4)
         Assert.Equal(-10.0F, a(2, 2).Real, 4)
+        s.Reset(4, 4)
+        Assert.Equal(-10.0F, s.DataArray(3, 3).Real, 4)
+        ' A new storage samples its default 50 x 50 grid.
+        Assert.Equal(49, New Storage3DParseB With {.StrToParse = "z"}.DataArray.GetUpperBound(1))
     End Sub
 
     <Fact>
@@ -117,7 +169,7 @@ Public Class ParseTests
         Dim s As New Storage3DParseB With {.StrToParse = "k*z"}
         Dim k As New Parameters With {.Name = "k"}
         k.Value.real = 1
-        s.addParam(k)
+        Assert.Equal(AddParamResult.Added, s.addParam(k))
         s.Reset(3, 3)
         Assert.Equal(-10.0F, s.DataArray(0, 0).Real, 4)
         k.Value.real = 2

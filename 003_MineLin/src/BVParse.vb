@@ -369,7 +369,7 @@ Public Class BVParse
         Y2 = Calc(X1 + dx, 0).Real
         Return 0.5 * (Y2 - Y1) / dx
     End Function
-    Public Function DoIntegral(ByVal ArrayEcuation(,) As VarEcuation, ByVal IntegralValue As Single, ByVal A As Single, ByVal B As Single, ByVal n As Single) As Integer
+    Public Function DoIntegral(ByVal ArrayEcuation(,) As VarEcuation, ByRef IntegralValue As Single, ByVal A As Single, ByVal B As Single, ByVal n As Single) As Integer
         Dim dx, rad As Single
         Dim i As Integer
         Dim Suma As Single
@@ -379,7 +379,7 @@ Public Class BVParse
             dx = (A - B) / n
             Suma = 0
             For i = 1 To n - 1
-                Suma = Suma + Calc(A + i * dx, 0).Real
+                Suma = Suma + Calc(B + i * dx, 0).Real
             Next
             RealPartA = Calc(A, 0).Real
             RealPartB = Calc(B, 0).Real
@@ -803,7 +803,8 @@ Public Class BVParse
             ElseIf strEcuation Like "j" Then
                 .Expresion = "j"
             Else
-                .Expresion = Val(strEcuation)
+                ' Val reads only dots, so a decimal comma that ReplaceComas wrote goes back to a dot.
+                .Expresion = Val(Replace(strEcuation, ",", "."))
             End If
 
             .idLink = ArrayEcuationUBound
@@ -1424,11 +1425,11 @@ Public Class BVParse
                     ElseIf Operation = TypeOperation.OpReal Then
                         objBin1 = clsBVMath.ComplexPol2Bin(ArrayValue(Pointer))
                         ArrayValue(CurrentOp).Modulo = Abs(objBin1.Real)
-                        ArrayValue(CurrentOp).Angulo = 0
+                        ArrayValue(CurrentOp).Angulo = If(objBin1.Real < 0, Math.PI, 0)
                     ElseIf Operation = TypeOperation.OpImag Then
                         objBin1 = clsBVMath.ComplexPol2Bin(ArrayValue(Pointer))
                         ArrayValue(CurrentOp).Modulo = Abs(objBin1.Imaginario)
-                        ArrayValue(CurrentOp).Angulo = 0
+                        ArrayValue(CurrentOp).Angulo = If(objBin1.Imaginario < 0, Math.PI, 0)
                     ElseIf Operation = TypeOperation.OpAng Then
                         ArrayValue(CurrentOp).Modulo = Abs(ArrayValue(Pointer).Angulo)
                     ElseIf Operation = TypeOperation.OpSgn Then
@@ -1706,10 +1707,9 @@ Public Class BVParse
                 TypeOfFunc = TypeOfFunction.fComplex
             End If
         Catch ex As Exception
-            ' Any exception shows a modal message box and returns BinOut, which is filled only
-            ' after the walk, so it is the default zero.
-            MsgBox("An error ocurred:" & Err.Description, MsgBoxStyle.Critical, "Error")
-            OpResult = TypeOfParseError.NoError
+            ' Any exception sets CalcResult to EUnknownError and returns BinOut, which is filled
+            ' only after the walk, so it is the default zero.
+            OpCalcResult = TypeOfCalcError.EUnknownError
         End Try
         Return BinOut
     End Function
@@ -1824,8 +1824,7 @@ Public Class BVParse
                 TypeOfFunc = TypeOfFunction.fComplex
             End If
         Catch ex As Exception
-            MsgBox("An error ocurred:" & Err.Description, MsgBoxStyle.Critical, "Error")
-            OpResult = TypeOfParseError.NoError
+            OpCalcResult = TypeOfCalcError.EUnknownError
         End Try
         Return BinOut
     End Function
@@ -1951,8 +1950,7 @@ Public Class BVParse
             OpCalcResult = TypeOfCalcError.NoError
             If TmpVal(0).Angulo Then TypeOfFunc = TypeOfFunction.fComplex
         Catch ex As Exception
-            MsgBox("An error ocurred:" & Err.Description, MsgBoxStyle.Critical, "Error")
-            OpResult = TypeOfParseError.NoError
+            OpCalcResult = TypeOfCalcError.EUnknownError
         End Try
         Return PolOut
     End Function
@@ -2070,9 +2068,7 @@ Public Class BVParse
             OpCalcResult = TypeOfCalcError.NoError
             If TmpVal(0).Imaginario Then TypeOfFunc = TypeOfFunction.fComplex
         Catch ex As Exception
-            MsgBox("An error ocurred:" & Err.Description, _
-                 MsgBoxStyle.Critical, "Error")
-            OpResult = TypeOfParseError.NoError
+            OpCalcResult = TypeOfCalcError.EUnknownError
         End Try
         Return BinOut
     End Function
@@ -2094,7 +2090,7 @@ Public Class BVParse
     Public Function Parse(ByVal StringToParse As String) As TypeOfFunction
         strToParse = StringToParse
         If OpResult = TypeOfParseError.Initialized Then Return DoParse()
-        Return TypeOfFunction.fError
+        Return Parse()
     End Function
     Public Function Parse(ByVal StringToParse As String, _
                 ByVal NameVarCplx As String, ByVal NameVarRe As String _
@@ -2241,7 +2237,8 @@ Public Class BVParse
                 ' the next pass.
                 If Not TmpStr = "0" Then
                     strTmp = TmpStr  'Several Parentesis 
-                    i = ArrayEcuation(caret - 1).idLink
+                    ' At the top the parent stays the root, whose idLink is -1.
+                    If caret > 1 Then i = ArrayEcuation(caret - 1).idLink
                 Else
                     Debugger.Break()
                     'Error inside the Parentesis
@@ -2330,11 +2327,14 @@ Public Class BVParse
             Or (strTmp2 = strVariableRe And Len(strTmp) > 1) _
             Or (strTmp2 = strVariableIm And Len(strTmp) > 1) Then
                 ' VariableCmplx
-                Debugger.Break()
+                ' A name that runs on past the variable, as "z2", is no term this parser reads.
+                DoParse = TypeOfFunction.fError
+                OpResult = TypeOfParseError.EParser
+                Exit Function
                 TmpStr = Mid(strTmp, 2, 1)
                 If TmpStr = "" Then TmpStr = CStr(ArrayEcuation(caret - 1).Operation)
                 SaveVariable(strTmp, i, CInt(TmpStr))
-            ElseIf Not Val(strTmp) = 0 Then
+            ElseIf Not Val(Replace(strTmp, ",", ".")) = 0 Then
                 'If it is a constant
                 enuTypeOfCurrExp = NoSNoVal(strTmp)
                 ' Reached for text starting with a nonzero number; NoSNoVal has decided whether
@@ -2414,10 +2414,16 @@ Public Class BVParse
                     Exit Function
                 End If
             ElseIf FindParamPosition(strTmp2) >= 0 Then
-                SaveParam(strTmp2, i, enuTypeofLink)
+                ' A lone parameter is added to the root, as a lone e, pi or j is.
+                SaveParam(strTmp2, i, TypeOperation.OpPlus)
+                strTmp = GetNewSubEcuation(caret)
+                If strTmp = "" Then
+                    OpResult = TypeOfParseError.ParseOk
+                    DoParse = enuTemp
+                    Exit Function
+                End If
             Else
                 If Not (strTmp2 = "+" Or strTmp2 = "-") Then
-                    Debugger.Break()
                     DoParse = TypeOfFunction.fError
                     OpResult = TypeOfParseError.EParser
                     Exit Function

@@ -23,8 +23,9 @@ Public Class Storage3DParseB
 #Region "constructor y destructor"
     Public Sub New()
         MyBase.New()
-        ' ArrayValue is not allocated here, because the base constructor runs Storage3D's Reset.
-        ' One of this class's Reset overloads must run before DataArray is read.
+        ' The base constructor runs Storage3D's Reset, which allocates nothing, so this class's
+        ' Reset sizes ArrayValue to the default grid.
+        Reset()
         intDataChanged = True
     End Sub
 #End Region
@@ -48,6 +49,7 @@ Public Class Storage3DParseB
         intScaleImag.Reset()
         PCondition = TypeOfCondition.CReady
         ReDim ArrayValue(intScaleX.NumberOfPoints - 1, intNumberOfPointsY - 1)
+        intDataChanged = True
     End Sub
     Public Shadows Sub Reset(ByVal PointsX As Single, ByVal PointsY As Single)
         If intScaleX.NumberOfPoints <> PointsX Then intScaleX.NumberOfPoints = PointsX
@@ -104,6 +106,7 @@ Public Class Storage3DParseB
         LocalResult = objParse.addParam(newParam)
         ' Only Added or Changed marks the grid stale. No OnDataChanged event is raised from here.
         If LocalResult = AddParamResult.Added Or LocalResult = AddParamResult.Changed Then intDataChanged = True
+        Return LocalResult
     End Function
 
     Public Overloads Function ModifyParam(ByVal ModParam As Parameters) As AddParamResult Implements IInternalParse.ModifyParam

@@ -85,6 +85,7 @@ Public Class Storage3DParseU
             intDataChanged = True
             RaiseEvent OnDataChanged(Me, New System.EventArgs)
         End If
+        Return LocalResult
     End Function
 
     Property SubGraphMode() As SubGraphType Implements IStorage.SubGraphMode
@@ -158,7 +159,6 @@ Public Class Storage3DParseU
             RaiseEvent OnDataChanged(Me, New System.EventArgs)
         Else
             ModifyParam = AddParamResult.NoAvailable
-            intDataChanged = False
         End If
     End Function
 
@@ -180,6 +180,7 @@ Public Class Storage3DParseU
         ' Reallocation discards the previous samples. The scales are cleared as well.
         ReDim ArrayValue(intScaleX.NumberOfPoints - 1, intNumberOfPointsY - 1)
         PCondition = TypeOfCondition.CReady
+        intDataChanged = True
     End Sub
 
     Sub Reset(ByVal Points As Single)
