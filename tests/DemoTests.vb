@@ -97,6 +97,10 @@ Public Class BarrierTests
         b.StepModule = 3
         Assert.Equal(33, b.NumberOfPoints)
         Assert.Equal(100 / 33, b.StepModule, 4)
+        ' A step longer than the range is one step from end to end.
+        b.StepModule = 1000
+        Assert.Equal(1, b.NumberOfPoints)
+        Assert.Equal(100.0F, b.StepModule)
         Assert.Throws(Of Exception)(Sub() b.StepModule = 0)
         Assert.Throws(Of Exception)(Sub() b.NumberOfPoints = -1)
     End Sub
@@ -141,6 +145,17 @@ Public Class BarrierTests
         Assert.Equal(3.0F, c.real, 4)
         Assert.Equal(4.0F, c.imaginario, 4)
         Assert.Equal(0.0F, b.CalcNextValue().modulo, 4)
+        ' Stepping back goes back along the line, and back again in go-and-come.
+        Dim back = Function() CType(GetType(BVComplexBarrier).GetMethod("CalcPreviousValue", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance Or Reflection.BindingFlags.DeclaredOnly).Invoke(b, Nothing), MineLin.Complex)
+        b.CalcNextValue()
+        Assert.Equal(0.0F, back().modulo, 4)
+        b.RunType = BarrierRunTypes.BRunGoAndCome
+        Assert.Equal(2.5F, back().modulo, 4)
+        Assert.Equal(5.0F, back().modulo, 4)
+        Assert.Equal(2.5F, back().modulo, 4)
+        b.StepModule = 100
+        Assert.Equal(1, b.NumberOfPoints)
+        Assert.Equal(5.0F, b.StepModule, 4)
     End Sub
 
     <Fact>

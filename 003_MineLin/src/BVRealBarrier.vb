@@ -31,7 +31,8 @@ Public Class BVRealBarrier
                 Dim temp As Double
                 temp = (d - c) / Value
                 If temp <= Int32.MaxValue Then
-                    intNOfPoints = CInt(temp)
+                    ' A step longer than the range still leaves one point, end to end.
+                    intNOfPoints = Math.Max(CInt(temp), 1)
                     h = (d - c) / intNOfPoints
                 Else : Throw New Exception("Too many points, must grow the Step")
                 End If
@@ -325,7 +326,7 @@ Public Class BVComplexBarrier
 
                                 Temp1 = ModuleMaxMin / Value
                                 If Temp1 <= Int32.MaxValue Then
-                                        intNOfPoints = CType(Temp1, Integer)
+                                        intNOfPoints = Math.Max(CType(Temp1, Integer), 1)
                                         intStep.modulo = ModuleMaxMin / intNOfPoints
                                 Else : Throw New Exception("Too many points, must grow the Step")
                                 End If
@@ -434,23 +435,30 @@ Public Class BVComplexBarrier
 
 
         Protected Function CalcPreviousValue() As Complex
-                Dim temp As Complex
+                Dim temp As New Complex
                 'Return value result
 
                 If intRunType = BarrierRunTypes.BRunAndReStart Then
                         If internalValue.modulo > Min.modulo Then  'not the min
-                                temp.binomical = objMath.ComplexAdd(internalValue, intStep)
+                                temp.binomical = objMath.ComplexSub(internalValue, intStep)
                         Else  'Go to the max
                                 temp = Max
                         End If
                 ElseIf intRunType = BarrierRunTypes.BRunGoAndCome Then
+                        ' As in BVRealBarrier, each end turns the run.
                         If blnGo Then  'is backward (Going)
                                 If internalValue.modulo > Min.modulo Then  'not the min
                                         temp.binomical = objMath.ComplexSub(internalValue, intStep)
+                                Else  'reach the min
+                                        temp.binomical = objMath.ComplexAdd(internalValue, intStep)
+                                        blnGo = Not blnGo
                                 End If
                         Else  'return back
                                 If internalValue.modulo < Max.modulo Then  'not the max
+                                        temp.binomical = objMath.ComplexAdd(internalValue, intStep)
+                                Else  'reach the max
                                         temp.binomical = objMath.ComplexSub(internalValue, intStep)
+                                        blnGo = Not blnGo
                                 End If
                         End If
                 ElseIf intRunType = BarrierRunTypes.BRunToTheEnd Then
@@ -460,6 +468,7 @@ Public Class BVComplexBarrier
                         End If
                 End If
 
+                internalValue = temp
                 Return temp
         End Function
 End Class
