@@ -106,6 +106,28 @@ Public Class Frames2DTests
     End Sub
 
     <Fact>
+    Public Sub L9_ASymmetricFrameIsSquareAndAxisLinesStayInTheirRange()
+        V.Add(Storage("x"), True)
+        Dim f = CType(V.CurrentFrame, Frame2DXYBase)
+        f.IsSimetrical = True
+        Assert.Equal(f.FrameRectangle.Width, f.FrameRectangle.Height)
+        ' Auto-adjust takes zero into the range; the lines stay between its ends.
+        Dim y = Frame().FrameCalcY
+        For Each r In {(10.0F, 70.0F), (-70.0F, -5.0F)}
+            CallMethod(y, "CalcLinearValues", r.Item1, r.Item2)
+            Dim n = CInt(GetField(y, "intNumberOfAxis")), first = CSng(GetField(y, "subAxisOffsetValue")), stp = CSng(GetField(y, "intSubAxisLblIncrement"))
+            Assert.InRange(first, Math.Min(r.Item1, 0), 0)
+            Assert.InRange(first + (n - 1) * stp, first, Math.Max(r.Item2, 0))
+        Next
+        Using bmp As New Bitmap(400, 300), g = Graphics.FromImage(bmp)
+            Dim x As New BVFrameCalcXYNew(New Rectangle(0, 0, 400, 300), g, New Pen(Color.Black), SystemFonts.DefaultFont, New SolidBrush(Color.Black), New BVSystemColors(BVSisColorType.S2D))
+            x.IsHorizontal = True
+            Assert.Equal(CSng(x.DrawingRectangle.Left), x.ScreenMin)
+            Assert.Equal(CSng(x.DrawingRectangle.Right), x.ScreenMax)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub L9_EachAxisTypePlacesTheCurve()
         Dim s = Storage("x*x")
         s.StartX = 1
@@ -121,6 +143,9 @@ Public Class Frames2DTests
         Dim y100 = f.FrameCalcY.Calc(100), y1000 = f.FrameCalcY.Calc(1000), y10000 = f.FrameCalcY.Calc(10000)
         Assert.Equal(y1000 - y100, y10000 - y1000, 1)
         AllOnCurve(Curve(V.CurrentGraph), Function(x) x * x)
+        V.YAxisType = EAxisType.Logarithmic
+        Dim yLog = CType(f.FrameCalcY, BVFrameCalcXYNew), at100 As Single = yLog.Calc(100)
+        Assert.Equal(100.0F, CSng(yLog.CalcInvToString(at100)), 0)
         V.YAxisType = EAxisType.Linear
         Assert.Equal(10000.0F, f.FrameCalcY.CalcInv(f.FrameCalcY.Calc(10000)), 0)
     End Sub
@@ -155,6 +180,11 @@ Public Class Frames2DTests
         Assert.False(V.AutoScale)
         Assert.Equal(10.0F, y.CalcInv(top) - y.CalcInv(bottom), 2)
         AllOnCurve(Curve(V.CurrentGraph), Function(x) x)
+        ' A new scale takes the limits it is given, Max first or Min first.
+        Dim fresh As New BVScale
+        fresh.Max = 10
+        fresh.Min = 0
+        Assert.Equal({0.0F, 10.0F}, {fresh.Min, fresh.Max})
     End Sub
 
     <Fact>

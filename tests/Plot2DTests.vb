@@ -108,6 +108,33 @@ Public Class Plot2DTests
         s.Reset(-5, 5, 200)
         Assert.Equal(200, s.DataArray.Length)
         Assert.Equal(5.0F, s.IndependientVarArray(199).real, 3)
+        ' A vector of X values of the caller's own is sampled as it is.
+        s.SubGraphMode = SubGraphType.TImag
+        s.ScanVector({New ComplexUndefinied(0.5F, 0), New ComplexUndefinied(3, 0)})
+        Assert.Equal({0.5F, 3.0F}, s.DataArray.Select(Function(c) c.imaginario).ToArray())
+        s.ScreenRect = New Rectangle(10, 20, 300, 200)
+        Assert.Equal(New Rectangle(10, 20, 300, 200), s.ScreenRect)
+    End Sub
+
+    <Fact>
+    Public Sub L7_ADisposedVisorNoLongerHearsItsStorage()
+        Dim s As New Storage2DParseU With {.StrToParse = "x"}
+        V.Add(s, True)
+        V.Dispose()
+        Assert.Null(Record.Exception(Sub() s.StrToParse = "2*x"))
+    End Sub
+
+    <Fact>
+    Public Sub L7_AWiderVectorMovesTheLinesAlreadyStored()
+        Dim g As New GraphOfVisor2D(0, Pens.Black, SubGraphType.TReal) With {.ScaleUsage = GraphOfVisor2D.EGraphCreation.InternalScale, .ScaleX = New BVScaleDiscrete, .ScaleY = New BVScale}
+        g.ScaleY.ScreenMin = 100
+        g.ScaleY.ScreenMax = 0
+        g.Add({New PointF(0, 0), New PointF(1, 10)}, True)
+        Dim before = g.ScaleY.Clone, y = CType(g.ArrayLines(0), PointF())(1).Y
+        g.Add({New PointF(0, -10), New PointF(1, 30)}, True)
+        Assert.Equal(g.ScaleY.Calc(before.CalcInv(y)), CType(g.ArrayLines(0), PointF())(1).Y, 3)
+        ' A list of lines made without a size keeps what it is given.
+        Assert.Equal(0, New BVArrayList().Add(1))
     End Sub
 
     <Fact>

@@ -46,6 +46,19 @@ Public Class SerialTests
     End Sub
 
     <Fact>
+    Public Sub L12_ImaginarySamplesGrowTheirOwnLine()
+        Dim g = NewSerial(10)
+        g.Add(0.0F, True)
+        g.Add(5.0F, True)
+        g.Add(2.0F, False)
+        g.Add(3.0F, False)
+        V.Redraw()
+        Dim gr = CType(g, GraphOfVisor2D)
+        Assert.Equal(2, CType(gr.ArrayLines(0), PointF()).Length)
+        Assert.Equal({2.0, 3.0}, Curve(gr, True).Select(Function(p) Math.Round(p.Y, 2)).ToArray())
+    End Sub
+
+    <Fact>
     Public Sub L12_AnArrayOfSamplesGoesInOneByOne()
         Dim g = NewSerial(4)
         CType(g, GraphOfVisor2DSerial).Add(New Single() {5, 6, 7, 8, 9}, True)

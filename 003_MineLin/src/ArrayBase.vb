@@ -204,7 +204,7 @@ Public Const ColorFileAngleDefault As String = "ColorAngle.bmp"
 Public Property OffsetY() As Integer
 Get
 If PictEscLoaded = True Then
-Return intOffsetY / (PictColor.Width - 2)
+Return intOffsetY * 100 / (PictColor.Width - 2)
 Else
 Return 0
 End If
@@ -458,8 +458,9 @@ tmpColor2 = (tmpColor2 + Porcentaje) / 2
 tmpColor1 = (tmpColor1 + Porcentaje) / 2
 End If
 
-tmpColor2 *= 255 + 1
-tmpColor1 *= (255 + 1) * (255 + 1)
+' Half levels are dropped before the shift, so no bit spills into the channel below.
+tmpColor2 = Int(tmpColor2) * (255 + 1)
+tmpColor1 = Int(tmpColor1) * (255 + 1) * (255 + 1)
 
 RGBGhost = tmpColor1 Or tmpColor2 Or tmpColor3
 
@@ -514,10 +515,11 @@ Return MaxValue
 End Get
 
 Set(ByVal Value As Single)
-' Max must stay at least MinimalDiference above Min. Otherwise the value is ignored,
-' unless ShiftLimitsOnOverLap is set. Example: Min 0, gap 0.1, Max set to 0.05 moves
+' Max must stay at least MinimalDiference above Min, or the limits are still inverted, as
+' Reset leaves them. Otherwise the value is ignored, unless ShiftLimitsOnOverLap is set.
+' Example: Min 0, gap 0.1, Max set to 0.05 moves
 ' Min to -0.05 and raises OnInternalDataChanged.
-If Value >= MinValue + intMinimalDiference Then
+If Value >= MinValue + intMinimalDiference Or MinValue > MaxValue Then
 MaxValue = Value
 blnIsCalculated = False
 Else
@@ -541,7 +543,7 @@ End Get
 Set(ByVal Value As Single)
 ' Mirrors the Max setter: Max is pushed up to Min plus the gap when shifting is
 ' allowed.
-If Value <= MaxValue - intMinimalDiference Then
+If Value <= MaxValue - intMinimalDiference Or MinValue > MaxValue Then
 MinValue = Value
 blnIsCalculated = False
 Else

@@ -3,9 +3,12 @@ Public Class BVArrayList
 
 	Public DoFixedSize As Boolean
 
+	''' <summary>
+	''' A new list holds 10 items, as its callers set, until Capacity is set otherwise.
+	''' </summary>
 	Public Sub New()
 
-		MyBase.New()
+		MyBase.New(10)
 	End Sub
 
 	''' <summary>

@@ -50,6 +50,10 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
           VAlignment = EVAlignment.Center
           HAlignment = EHAlignment.Rigth
         End If
+        ' The screen ends follow the new orientation, as the rectangle setters place them.
+        intScreenMax = If(Value, RectPoints.Right, RectPoints.Top)
+        intScreenMin = If(Value, RectPoints.Left, RectPoints.Bottom)
+        blnIsCalculated = False
       End If
     End Set
   End Property
@@ -206,7 +210,7 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
           If (intSubAxisLblIncrement = 0) Then
             Diagnostics.Debugger.Break()
           End If
-          intNumberOfAxis = CInt(MaxTmp / intSubAxisLblIncrement) + 1
+          intNumberOfAxis = System.Math.Floor(MaxTmp / intSubAxisLblIncrement) + 1
           intOffsetAxis0 = POriginOrdinate
           intSubAxisIncrement = intSubAxisLblIncrement * PEscale
           subAxisOffsetValue = 0
@@ -220,11 +224,11 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
           If (intSubAxisLblIncrement = 0) Then
             Diagnostics.Debugger.Break()
           End If
-          intNumberOfAxis = 1 + CInt(MaxTmp / intSubAxisLblIncrement) - CInt(MinTmp / intSubAxisLblIncrement)
+          intNumberOfAxis = 1 + System.Math.Floor(MaxTmp / intSubAxisLblIncrement) - System.Math.Ceiling(MinTmp / intSubAxisLblIncrement)
           intOffsetAxis0 = POriginOrdinate
           intSubAxisIncrement = intSubAxisLblIncrement * PEscale
-          subAxisOffsetValue = CInt(MinTmp / intSubAxisLblIncrement) * intSubAxisLblIncrement
-          subAxisOffset = intOffsetAxis0 + CInt(MinTmp / intSubAxisLblIncrement) * intSubAxisIncrement
+          subAxisOffsetValue = System.Math.Ceiling(MinTmp / intSubAxisLblIncrement) * intSubAxisLblIncrement
+          subAxisOffset = intOffsetAxis0 + System.Math.Ceiling(MinTmp / intSubAxisLblIncrement) * intSubAxisIncrement
         Else
           ' If zero is outside the range, the first line is the smallest step multiple at or above
           ' min, placed through the base mapping, and the count is Floor(span/step).
@@ -341,13 +345,12 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
           y = tmp - sizeLbl.Height
         End If
         If HAlignment = EHAlignment.Rigth Then
-          ' x is an absolute coordinate: labels are right-aligned against x = 50, the width of the
-          ' left margin.
-          x = 50 - sizeLbl.Width
+          ' Labels are right-aligned against the end of the frame's left margin, 50 pixels wide.
+          x = RectWorld.Left + 50 - sizeLbl.Width
         ElseIf HAlignment = EHAlignment.Center Then
-          x = (50 - sizeLbl.Width) * 0.5
+          x = RectWorld.Left + (50 - sizeLbl.Width) * 0.5
         ElseIf HAlignment = EHAlignment.Left Then
-          x = 10
+          x = RectWorld.Left + 10
         End If
         intGraph.DrawString(tmpLabel, drawFont, drawBrush, x, y)
       Next i
@@ -402,7 +405,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
         CalcInvToString = 1.0E+30
       End If
     ElseIf intAxisType = EAxisType.Logarithmic Then
-      If PEscale > 0 Then
+      If PEscale <> 0 Then
         CalcInvToString = System.Math.Pow(10.0#, ((Value - POriginOrdinate) / PEscale))
       Else
         If (Value - POriginOrdinate) > 0 Then
@@ -597,8 +600,11 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
     max1010 = CalcInv(intScreenMax)
     Resolucion = clsBVMathFunc.Order(Max - Min)
     Resolucion = 0.1 * System.Math.Pow(10, Resolucion)
-    i = System.Math.Ceiling(tmpValue / System.Math.Pow(10, tmpValue)) - 1
+    ' i counts the steps from the last round value, a multiple of 10 steps, which becomes the base:
+    ' 235 with a step of 1 starts at 230 + 5.
+    i = System.Math.Round(tmpValue / Resolucion) Mod 10
     tmpValue2 = tmpValue
+    tmpValue = tmpValue - i * Resolucion
     IncrLbl = 1
     intSignificant = objStrMath.CifrasSign(max1010, tmpValue, 2)
     If intIsHorizontal Then
@@ -685,11 +691,11 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
               y = tmp - sizeLbl.Height
             End If
             If HAlignment = EHAlignment.Rigth Then
-              x = 50 - sizeLbl.Width
+              x = RectWorld.Left + 50 - sizeLbl.Width
             ElseIf HAlignment = EHAlignment.Center Then
-              x = (50 - sizeLbl.Width) * 0.5
+              x = RectWorld.Left + (50 - sizeLbl.Width) * 0.5
             ElseIf HAlignment = EHAlignment.Left Then
-              x = 10
+              x = RectWorld.Left + 10
             End If
             If i = 0 Then
               intGraph.DrawLine(PenAxis, RectPoints.Right, tmp, RectPoints.Left, tmp)
@@ -797,11 +803,11 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
             tmpLabel = objStrMath.Multiplos(intSignificant2, intSignificant, BraleBex.TypeOfDecimales.TDecimales)
             sizeLbl = intGraph.MeasureString(tmpLabel, drawFont)
             If HAlignment = EHAlignment.Rigth Then
-              x = 50 - sizeLbl.Width
+              x = RectWorld.Left + 50 - sizeLbl.Width
             ElseIf HAlignment = EHAlignment.Center Then
-              x = (50 - sizeLbl.Width) * 0.5
+              x = RectWorld.Left + (50 - sizeLbl.Width) * 0.5
             ElseIf HAlignment = EHAlignment.Left Then
-              x = 10
+              x = RectWorld.Left + 10
             End If
             If VAlignment = EVAlignment.Botton Then
               y = PointL

@@ -513,7 +513,6 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
         Me.ConstructVectorFromSingle(v, u)
         Me.intCurrentGraph.Add(u, True)
         Me.UpdateGraphScale()
-        Debugger.Break()
         Me.intArrGraphs.UpdateValue(Me.intCurrentGraph.Id, Me.intCurrentGraph, True)
         Me.wasRedrawed = False
         Me.Refresh()
@@ -761,14 +760,13 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
     End Sub
 
     Overloads Sub Resize(ByVal newSize As System.Drawing.Rectangle)
-        Debugger.Break()
         Me.BmpValues = New Bitmap(newSize.Width, newSize.Height)
         Me.intGraph = Graphics.FromImage(Me.BmpValues)
         Me.intFrameCalcX.UsedGraph = Me.intGraph
         Me.intFrameCalcY.UsedGraph = Me.intGraph
 
         Me.GUtil = New GraphicUtilities(Me.PenValue, Me.intGraph)
-        Me.FrameRectangle = Me.RectWorld
+        Me.FrameRectangle = newSize
         Me.wasResized = False
     End Sub
 

@@ -66,9 +66,13 @@ Public Class GraphOfVisor2D
     End Sub
 
     Public Overloads Sub Add(ByVal v() As System.Drawing.PointF, ByVal Real As Boolean) Implements IGraphOfVisor2D.Add
-        ' The scales are widened before the vector is stored. The points themselves are kept
-        ' unchanged.
-        If ScaleUsage = EGraphCreation.InternalScale Then ScanVector(v)
+        ' The scales are widened before the vector is stored, and the lines already stored follow a
+        ' wider ScaleY, as in the Single version. The points themselves are kept unchanged.
+        If ScaleUsage = EGraphCreation.InternalScale Then
+            ScaleYBack = ScaleY.Clone
+            ScanVector(v)
+            If ScaleY.Max <> ScaleYBack.Max Or ScaleY.Min <> ScaleYBack.Min Then Me.UpdatePoints(ScaleYBack, ScaleY)
+        End If
         If Real Then
             ArrayLines.Add(v)
         Else
@@ -88,7 +92,6 @@ Public Class GraphOfVisor2D
             If Changed Then Me.UpdatePoints(ScaleYBack, ScaleY)
         End If
         If Real Then
-            System.Diagnostics.Debugger.Break()
             ' Sample K lies at index K of ScaleX.
             Dim V(s.GetUpperBound(0)) As System.Drawing.PointF
             For K = 0 To s.GetUpperBound(0)

@@ -68,14 +68,15 @@ Public Class GraphOfVisor2DSerial
                 ArrayLines.Add(arr)
             End If
         Else
-            System.Diagnostics.Debugger.Break()
-            If ArrayLines.Count > 0 Then
-                arr = CType(ArrayLines.GetValue(ArrayLinesI.Count - 1), System.Drawing.PointF())
+            ' The imaginary line grows in place, mapped through ScaleY as the real one is.
+            If ArrayLinesI.Count > 0 Then
+                arr = CType(ArrayLinesI(ArrayLinesI.Count - 1), System.Drawing.PointF())
                 ReDim Preserve arr(arr.GetUpperBound(0) + 1)
-                arr(arr.GetUpperBound(0)) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(arr.GetUpperBound(0)), s)
+                arr(arr.GetUpperBound(0)) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(arr.GetUpperBound(0)), ScaleY.Calc(s))
+                ArrayLinesI(ArrayLinesI.Count - 1) = arr
             Else
                 ReDim arr(0)
-                arr(0) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(0), s)
+                arr(0) = New System.Drawing.PointF(ScaleX.GetIndependentVarScaled(0), ScaleY.Calc(s))
                 ArrayLinesI.Add(arr)
             End If
         End If

@@ -219,7 +219,7 @@ Public Class GraphicUtilities
                                         ByVal Base As Single, _
                                         ByVal IsVertical As Boolean, _
                                         ByVal Top As ETypeOfCutOff)
-        System.Diagnostics.Debugger.Break()
+        ' A vertical rectangle runs from its cut-off height down to Base.
         If IsVertical Then
             If Top = ETypeOfCutOff.Middle Then
                 Dim MiddleY As Single
@@ -227,13 +227,13 @@ Public Class GraphicUtilities
                 intGraph.DrawRectangle( _
                                             UsedPen, _
                                             X1.X, _
-                                            MiddleY, _
+                                            Min(MiddleY, Base), _
                                             Abs(X1.X - X2.X), _
-                                            MiddleY)
+                                            Abs(Base - MiddleY))
             ElseIf Top = ETypeOfCutOff.Bottom Then
-                intGraph.DrawRectangle(UsedPen, X1.X, X1.Y, Abs(X1.X - X2.X), X1.Y)
+                intGraph.DrawRectangle(UsedPen, X1.X, Min(X1.Y, Base), Abs(X1.X - X2.X), Abs(Base - X1.Y))
             ElseIf Top = ETypeOfCutOff.Top Then
-                intGraph.DrawRectangle(UsedPen, X1.X, X2.Y, Abs(X1.X - X2.X), X2.Y)
+                intGraph.DrawRectangle(UsedPen, X1.X, Min(X2.Y, Base), Abs(X1.X - X2.X), Abs(Base - X2.Y))
             End If
         Else
 

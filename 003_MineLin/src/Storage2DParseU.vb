@@ -440,7 +440,7 @@ Public MustInherit Class StorageBase
     End Property
     Public Property ScreenRect() As System.Drawing.Rectangle Implements IScreen.ScreenRect
         Get
-            ScreenRect = New System.Drawing.Rectangle(intScaleX.ScreenMin, intScaleReal.ScreenMax, intScaleX.ScreenMax, intScaleReal.ScreenMin)
+            ScreenRect = System.Drawing.Rectangle.FromLTRB(intScaleX.ScreenMin, intScaleReal.ScreenMax, intScaleX.ScreenMax, intScaleReal.ScreenMin)
         End Get
         Set(ByVal Value As System.Drawing.Rectangle)
             intScaleX.ScreenMax = Value.Right
@@ -527,12 +527,15 @@ Public MustInherit Class Storage2D
         End Set
     End Property
     ''' <summary>
-    ''' The caller's array itself is kept, not a copy, so later writes to ArrayX go into that
-    ''' array.
+    ''' The caller's array itself is kept, not a copy. The samples follow its length and are
+    ''' taken again at its X values on the next read.
     ''' </summary>
     Sub ScanVector(ByVal v() As ComplexUndefinied)
         ArrayX = v
         intScanMode = EScanType.Custom
+        intScaleX.NumberOfPoints = v.Length
+        ReDim ArrayValue(v.GetUpperBound(0))
+        intDataChanged = True
     End Sub
     ''' <summary>
     ''' Values are converted in place to the new view. They are not recomputed from the
@@ -778,7 +781,7 @@ Public Class Storage2DParseU
                 Dim i As Integer
                 If TypeOfSubGraph = SubGraphType.TReal Or TypeOfSubGraph = SubGraphType.TImag Then
                     For i = 0 To NPoints
-                        ArrayX(i).real = DY * i + Min
+                        If intScanMode <> EScanType.Custom Then ArrayX(i).real = DY * i + Min
                         'Calculo el y(x) para los valores calculados
                         ArrayValue(i).binomical = objParse.Calc(ArrayX(i).binomical)
                         'Veo si los valor calculados son los mayores 
@@ -790,7 +793,7 @@ Public Class Storage2DParseU
                     ' intScaleImag tracks the angle range. ScaleY depends on this pairing.
                     Dim CTemp As New Complex
                     For i = 0 To NPoints
-                        ArrayX(i).real = DY * i + Min
+                        If intScanMode <> EScanType.Custom Then ArrayX(i).real = DY * i + Min
                         'Calculo el y(x) para los valores calculados
                         CTemp.binomical = objParse.Calc(ArrayX(i).binomical)
                         'Veo si los valor calculados son los mayores 

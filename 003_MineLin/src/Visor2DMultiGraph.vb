@@ -90,6 +90,12 @@ Public Class Visor2DMultiGraph
         ' Setting EDisposing first stops the Paint and Resize handlers, which act only in
         ' EReady.
         intEngineState = EEngineState.EDisposing
+        ' The storages stop calling this visor.
+        For Each Frame As IFrameOfVisor In ArrFrames.Values
+            For Each Graph As GraphOfVisor2D In Frame.ArrGraphs.Values
+                ForgetGraph(Graph)
+            Next
+        Next
 
         intFrameN = Nothing
         intGraphN = Nothing
@@ -337,7 +343,6 @@ Public Class Visor2DMultiGraph
     End Property
 
     Public Function RemoveGraph(ByVal IdGraph As Integer) As Boolean
-        Debugger.Break()
 
         Dim Graph As GraphOfVisor2D
 
@@ -359,7 +364,6 @@ Public Class Visor2DMultiGraph
     End Function
 
     Public Function RemoveFrame(ByVal IdFrame As Integer) As Boolean
-        Debugger.Break()
 
         ' The last remaining frame is only cleared, never removed, and the call returns False.
         If ArrFrames.Count > 1 Then
@@ -381,7 +385,6 @@ Public Class Visor2DMultiGraph
     End Function
 
     Public Sub ClearFrame(ByVal IdFrame As Integer)
-        Debugger.Break()
         Dim Graph As GraphOfVisor2D
         If Not ArrFrames.Contains(IdFrame) Then
             RaiseEvent SendMessage(Me, "Unknown Frame")
