@@ -86,6 +86,16 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub P2_AStorageThatWasReplacedNoLongerReachesTheSurface()
+        Dim other As New Storage3DParseU With {.StrToParse = "z*z"}
+        Visor(frm).InputStorage = other
+        Storage(frm).StrToParse = "z"
+        Assert.Same(other.DataArray, GetField(Visor(frm), "points"))
+        other.StrToParse = "2*z"
+        Assert.Same(other.DataArray, GetField(Visor(frm), "points"))
+    End Sub
+
+    <Fact>
     Public Sub P2_TheHistoryDropsItsOldestEntriesPastSix()
         For Each f In {"z+1", "z+2", "z+3", "z+4"}
             Enter(f)
@@ -216,6 +226,12 @@ Public Class ProgramTests
             frm.MnuItmColorCustom.PerformClick()
             Assert.True(frm.MnuItmColorCustom.Checked)
             Assert.All(Vertices(Visor(frm)), Sub(p) Assert.Equal(Color.Magenta.ToArgb(), p.Color))
+            Dim rgb = CType(GetField(Visor(frm), "objRGBValue"), RGBFunctions)
+            rgb.OffsetY = 50
+            Assert.Equal(50, rgb.OffsetY)
+            ' Half levels stay in their own channel.
+            Dim grey As Single = &H646464
+            Assert.Equal(&H4B4B00, CInt(rgb.RGBGhost(grey, 51, False)) And &HFFFF00)
         Finally
             Environment.CurrentDirectory = old
         End Try

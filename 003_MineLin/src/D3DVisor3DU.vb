@@ -133,7 +133,8 @@ Public Class D3DVisor3DU
     Public WriteOnly Property InputStorage() As IStorage Implements IVisor3DComplexU.InputStorage
         Set(ByVal Value As IStorage)
             ' CType throws InvalidCastException for any other storage type, so the Else branch is
-            ' reached only when Value is Nothing.
+            ' reached only when Value is Nothing. A storage that is replaced is no longer heard.
+            If SU IsNot Nothing AndAlso SU IsNot Value Then RemoveHandler SU.OnDataChanged, AddressOf OnDataChanged
             SU = CType(CType(Value, IStorage3DUnd), Storage3DParseU)
             If Not SU Is Nothing Then
                 ' Setting the same storage Id again does nothing, so OnDataChanged is attached
