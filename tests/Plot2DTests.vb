@@ -117,6 +117,16 @@ Public Class Plot2DTests
     End Sub
 
     <Fact>
+    Public Sub L7_AVerticalRectangleReachesItsBase()
+        Using bmp As New Bitmap(60, 60), g = Graphics.FromImage(bmp)
+            g.Clear(Color.White)
+            Call New GraphicUtilities(Pens.Black, g).DrawRectangle(Pens.Black, New PointF(10, 20), New PointF(30, 20), 50, True, GraphicUtilities.ETypeOfCutOff.Bottom)
+            Assert.Equal(Color.Black.ToArgb(), bmp.GetPixel(10, 45).ToArgb())
+            Assert.Equal(Color.White.ToArgb(), bmp.GetPixel(10, 55).ToArgb())
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub L7_ADisposedVisorNoLongerHearsItsStorage()
         Dim s As New Storage2DParseU With {.StrToParse = "x"}
         V.Add(s, True)
