@@ -24,9 +24,8 @@ Public Class Storage3DParseB
     Public Sub New()
         MyBase.New()
         ' The base constructor runs Storage3D's Reset, which allocates nothing, so this class's
-        ' Reset sizes ArrayValue to the default grid.
+        ' Reset sizes ArrayValue to the default grid and marks it stale.
         Reset()
-        intDataChanged = True
     End Sub
 #End Region
 
