@@ -148,6 +148,20 @@ Public Class Frames2DTests
         Assert.Equal(100.0F, CSng(yLog.CalcInvToString(at100)), 0)
         V.YAxisType = EAxisType.Linear
         Assert.Equal(10000.0F, f.FrameCalcY.CalcInv(f.FrameCalcY.Calc(10000)), 0)
+        ' A small log range from a non-round start puts its first major line at 240 on either axis.
+        For Each horizontal In {True, False}
+            Using bmp As New Bitmap(300, 200), g = Graphics.FromImage(bmp)
+                Dim colours As New BVSystemColors(BVSisColorType.S2D)
+                colours.SetDefaultColors(GraphColorMode.CScreen)
+                Dim a As New BVFrameCalcXYNew(New Rectangle(0, 0, 300, 200), g, New Pen(Color.Black), SystemFonts.DefaultFont, New SolidBrush(Color.Black), colours)
+                a.IsHorizontal = horizontal
+                a.Reset(235, 280)
+                a.AxisType = EAxisType.Logarithmic
+                Dim at240 = CInt(Math.Floor(a.Calc(240))), axis = a.UsedPen.Color.ToArgb
+                Dim onLine = Enumerable.Range(at240 - 1, 3).Any(Function(p) If(horizontal, bmp.GetPixel(p, 100), bmp.GetPixel(150, p)).ToArgb = axis)
+                Assert.True(onLine, If(horizontal, "horizontal", "vertical"))
+            End Using
+        Next
     End Sub
 
     <Fact>

@@ -662,6 +662,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
         Loop While i < 10
         tmpValue = tmpValue + 10 * Resolucion
         i = 0
+        tmpValue2 = tmpValue
       Loop While tmpValue2 < max1010
     Else
       sizeLbl = intGraph.MeasureString("0000", drawFont)
@@ -711,6 +712,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
         Loop While i < 10
         i = 0
         tmpValue = tmpValue + 10 * Resolucion
+        tmpValue2 = tmpValue
       Loop While tmpValue2 < max1010
     End If
   End Sub
