@@ -5,7 +5,6 @@
 Public Class BVControlsMath
 
     Dim BVMathFunc As New BraleBex.BVMathFunctions
-    Dim clsBraleBex As New BraleBex.BraleBex()
 
     ''' <summary>
     ''' The Long return type means this step only yields whole numbers.
@@ -18,7 +17,7 @@ Public Class BVControlsMath
         End If
     End Function
 
-    Const StepTmp As Integer = 45
+    Const DegreesStep As Integer = 45
 
     ''' <summary>
     ''' Integer division first reduces the value to a multiple of 45, truncating toward zero, then
@@ -26,15 +25,15 @@ Public Class BVControlsMath
     ''' despite ByRef.
     ''' </summary>
     Friend Function UpDown45Degrees(ByRef Valor As Single, ByVal blnUp As Boolean) As Single
-        Dim dblValor As Single
+        Dim sglValor As Single
 
-        dblValor = StepTmp * CLng(Valor \ StepTmp)
+        sglValor = DegreesStep * CLng(Valor \ DegreesStep)
         If blnUp Then
-            dblValor = dblValor + StepTmp
+            sglValor = sglValor + DegreesStep
         Else
-            dblValor = dblValor - StepTmp
+            sglValor = sglValor - DegreesStep
         End If
-        Return dblValor
+        Return sglValor
 
     End Function
 
@@ -44,7 +43,7 @@ Public Class BVControlsMath
     ''' </summary>
     Friend Function IncExp(ByRef Valor As Single, ByVal blnInc As Boolean) As Single
         Dim sglTmp, sglValor As Single
-        sglTmp = BVMathFunc.RoundLog((Valor), Not blnInc)
+        sglTmp = BVMathFunc.RoundLog(Valor, Not blnInc)
         If blnInc Then
             sglValor = 2 * sglTmp
             Return BVMathFunc.RoundLog(sglValor, True)
@@ -296,40 +295,40 @@ Public Class BVControlsMath
     ''' </summary>
     Friend Function UpDwnOctavas(ByVal Valor As Single, ByVal Arriba As Boolean) As Single
 
-        Dim dblValorOrden, dblValor As Single
+        Dim sglValorOrden, sglValor As Single
 
         If Valor <> 0 Then
-            dblValorOrden = Math.Log10(Math.Abs(Valor))
+            sglValorOrden = Math.Log10(Math.Abs(Valor))
         Else
-            dblValorOrden = 0
+            sglValorOrden = 0
         End If
         If Arriba Then
-            dblValor = 10 ^ (Int(dblValorOrden))
-            dblValorOrden = Int(Valor * 10 / dblValor) / 10
-            If dblValorOrden >= 5 Then
-                dblValor = 10 * dblValor
-            ElseIf dblValorOrden >= 2 Then
-                dblValor = 5 * dblValor
-            ElseIf dblValorOrden >= 1 Then
-                dblValor = 2 * dblValor
+            sglValor = 10 ^ (Int(sglValorOrden))
+            sglValorOrden = Int(Valor * 10 / sglValor) / 10
+            If sglValorOrden >= 5 Then
+                sglValor = 10 * sglValor
+            ElseIf sglValorOrden >= 2 Then
+                sglValor = 5 * sglValor
+            ElseIf sglValorOrden >= 1 Then
+                sglValor = 2 * sglValor
             End If
         Else
-            dblValor = 10 ^ (Int(dblValorOrden))
-            dblValorOrden = Int(Valor * 10 / dblValor) / 10
-            If dblValorOrden <= 1 Then
-                dblValor = dblValor / 2
-            ElseIf dblValorOrden <= 2 Then
-                dblValor = dblValor
-            ElseIf dblValorOrden <= 5 Then
-                dblValor = 2 * dblValor
-            ElseIf dblValorOrden <= 10 Then
-                dblValor = 5 * dblValor
+            sglValor = 10 ^ (Int(sglValorOrden))
+            sglValorOrden = Int(Valor * 10 / sglValor) / 10
+            If sglValorOrden <= 1 Then
+                sglValor = sglValor / 2
+            ElseIf sglValorOrden <= 2 Then
+                sglValor = sglValor
+            ElseIf sglValorOrden <= 5 Then
+                sglValor = 2 * sglValor
+            ElseIf sglValorOrden <= 10 Then
+                sglValor = 5 * sglValor
             Else
                 Stop
             End If
         End If
 
-        Return dblValor
+        Return sglValor
 
     End Function
 

@@ -195,7 +195,6 @@ Partial Public Class BVUpDwnHeredado
     End Property
 
     Private valTmp As Single
-    Private TxtTmp As String
     Private EnableMessages As Boolean
 
     ''' <summary>
@@ -214,9 +213,9 @@ Partial Public Class BVUpDwnHeredado
     ''' </summary>
     Protected Overrides Sub UpdateEditText()
         Dim dblTmp As Double
-        Dim obj1 As New BraleBex.BraleBex
-        dblTmp = obj1.DecodeMultiplos((Me.Text))
-        If obj1.BlnError Then
+        Dim objDecoder As New BraleBex.BraleBex
+        dblTmp = objDecoder.DecodeMultiplos((Me.Text))
+        If objDecoder.BlnError Then
             Result = UpDwnStates.EParseError
             SendMessage()
         Else
@@ -281,13 +280,13 @@ Partial Public Class BVUpDwnHeredado
     ''' caret. Enter or leaving the box shows the clamped value (ValidateEditText).
     ''' </summary>
     Public Sub OnTextChanged1(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.TextChanged
-        Dim dblTmp As Single
-        dblTmp = objStrMath.DecodeMultiplos((Text))
+        Dim sglTmp As Single
+        sglTmp = objStrMath.DecodeMultiplos((Text))
         If objStrMath.BlnError Then
             Result = UpDwnStates.EParseError
             SendMessage()
         Else
-            Value = dblTmp
+            Value = sglTmp
         End If
     End Sub
 
