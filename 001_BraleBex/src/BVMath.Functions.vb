@@ -848,40 +848,40 @@ Public Class BVMathFunctions
             ' For Z1 = r∠θ and Z2 = a + ib, the result has modulus exp(a·ln r − b·θ) and angle
             ' b·ln r + a·θ. The branches drop the terms that are zero. 2∠0 raised to 3 gives
             ' modulus exp(3·ln 2) = 8.
-            Dim php As Single ' exponente en polares
+            Dim LnModulo As Single ' exponente en polares
             If Z2.Imaginario = 0 Then
                 ' A zero exponent leaves the angle at 0 and the modulus at 1.
                 If Z2.Real = 0 Then
                     'UnoExponenteCero
                     ComplexExp.Modulo = 1
                 Else
-                    php = Z2.Real * Math.Log(Z1.Modulo)
-                    If php > 80 Then
+                    LnModulo = Z2.Real * Math.Log(Z1.Modulo)
+                    If LnModulo > 80 Then
                         ComplexExp.Modulo = intOverflow
                         ComplexExp.PointDescription = PointDescriptor.pOverflow
                     Else
-                        ComplexExp.Modulo = Math.Exp(php)
+                        ComplexExp.Modulo = Math.Exp(LnModulo)
                     End If
                     ComplexExp.Angulo = Z2.Real * Z1.Angulo
                 End If
             ElseIf Z2.Real = 0 Then
-                php = -Z2.Imaginario * Z1.Angulo
-                If php > 80 Then
+                LnModulo = -Z2.Imaginario * Z1.Angulo
+                If LnModulo > 80 Then
                     ComplexExp.Modulo = intOverflow
                     ComplexExp.PointDescription = PointDescriptor.pOverflow
                 Else
-                    ComplexExp.Modulo = Math.Exp(php)
+                    ComplexExp.Modulo = Math.Exp(LnModulo)
                 End If
                 ComplexExp.Angulo = Z2.Imaginario * Math.Log(Z1.Modulo)
             Else
                 Dim x As Single
                 x = Math.Log(Z1.Modulo)
-                php = Z2.Real * x - Z2.Imaginario * Z1.Angulo
-                If php > 80 Then
+                LnModulo = Z2.Real * x - Z2.Imaginario * Z1.Angulo
+                If LnModulo > 80 Then
                     ComplexExp.Modulo = intOverflow
                     ComplexExp.PointDescription = PointDescriptor.pOverflow
                 Else
-                    ComplexExp.Modulo = Math.Exp(php)
+                    ComplexExp.Modulo = Math.Exp(LnModulo)
                 End If
                 ComplexExp.Angulo = Z2.Imaginario * x + Z2.Real * Z1.Angulo
             End If
@@ -1693,7 +1693,7 @@ Public Class BVMathFunctions
     ''' </remarks>
     Public Function RoundNumber(ByRef Valor As Single, ByRef NroDec As Integer) As Single
         'http://www.mcu.es/docs/calculo.htm
-        Dim dg As Double, cx, ut As Single
+        Dim AbsValue As Double, DigitsScale, OrderScale As Single
 
         If Valor = 0 Then
             RoundNumber = 0
@@ -1701,21 +1701,21 @@ Public Class BVMathFunctions
             ' Calcula el Módulo del número y la potencia a la que llevarlo
 
             ' A Single holds seven digits: 4.7 is 4.6999998 as a Single and keeps its decimal.
-            dg = CDbl(CStr(Math.Abs(Valor)))
-            ' cx = 10^NroDec scales the kept digits. For 3666.8 with NroDec 2, ut becomes 1000,
-            ' Int(366.68) = 366, and the result is 3660.
-            cx = CSng(Math.Pow(10, NroDec))
+            AbsValue = CDbl(CStr(Math.Abs(Valor)))
+            ' DigitsScale = 10^NroDec scales the kept digits. For 3666.8 with NroDec 2, OrderScale
+            ' becomes 1000, Int(366.68) = 366, and the result is 3660.
+            DigitsScale = CSng(Math.Pow(10, NroDec))
 
             ' A partir de aquí, le calcula los decimales a truncar o el redondeo necesario
-            ut = Log10(CSng(dg))
-            If ut < 0 Then
-                ut = -Fix(ut)
-                ut = CSng(Math.Pow(10, ut))
-                RoundNumber = CSng(Int(dg * ut * cx) / ut / cx)
+            OrderScale = Log10(CSng(AbsValue))
+            If OrderScale < 0 Then
+                OrderScale = -Fix(OrderScale)
+                OrderScale = CSng(Math.Pow(10, OrderScale))
+                RoundNumber = CSng(Int(AbsValue * OrderScale * DigitsScale) / OrderScale / DigitsScale)
             Else
-                ut = Int(ut)
-                ut = CSng(Math.Pow(10, ut))
-                RoundNumber = CSng(Int(dg * cx / ut) * ut / cx)
+                OrderScale = Int(OrderScale)
+                OrderScale = CSng(Math.Pow(10, OrderScale))
+                RoundNumber = CSng(Int(AbsValue * DigitsScale / OrderScale) * OrderScale / DigitsScale)
             End If
 
             ' Digits are cut on the absolute value and the sign is put back after, so negative
@@ -1735,9 +1735,9 @@ Public Class BVMathFunctions
     ''' - Revisado el 08/03/2007
     ''' </remarks>
     Public Function Decimales(ByRef Valor As Single, ByVal NroDec As Integer) As Single
-        Dim ec2 As Single
-        ec2 = CSng(Math.Pow(10, NroDec))
-        Decimales = Int(Valor * ec2) / ec2
+        Dim DigitsScale As Single
+        DigitsScale = CSng(Math.Pow(10, NroDec))
+        Decimales = Int(Valor * DigitsScale) / DigitsScale
     End Function
 
 #End Region
@@ -1754,14 +1754,14 @@ Public Class BVMathFunctions
     ''' </remarks>
     Public Function Order(ByRef Valor As Single) As Single
         If Valor <> 0 Then
-            Dim dr As Single
-            dr = Math.Abs(Valor)
-            dr = CSng(Math.Log10(dr))
+            Dim LogValue As Single
+            LogValue = Math.Abs(Valor)
+            LogValue = CSng(Math.Log10(LogValue))
             ' Int rounds down, so 250 gives 2 and 0.03 gives −2.
-            Return Int(dr)
+            Return Int(LogValue)
         End If
         ' A value of 0 has no order, and 1 is returned.
-        Order = CSng(1)
+        Order = 1
     End Function
 
     ''' <summary>
@@ -1774,15 +1774,15 @@ Public Class BVMathFunctions
     ''' el escalón.</param>
     ''' <returns>El escalon siguiente</returns>
     Public Function IncrementEsc(ByRef Valor As Single, ByRef blnInc As Boolean) As Single
-        Dim dyy As Single
+        Dim StepValue As Single
         ' This goes one step on the series and rounds the result up again. 25 goes up to 100 and
         ' down to 10.
-        dyy = RoundLog(Valor, blnInc)
+        StepValue = RoundLog(Valor, blnInc)
         If blnInc Then
-            dyy = 2 * dyy
-        Else : dyy = CSng(0.5 * dyy)
+            StepValue = 2 * StepValue
+        Else : StepValue = CSng(0.5 * StepValue)
         End If
-        Return RoundLog(dyy, True)
+        Return RoundLog(StepValue, True)
     End Function
 
     ''' <summary>
@@ -1796,11 +1796,11 @@ Public Class BVMathFunctions
     ''' - Revisado el 08/03/2007
     ''' </remarks>
     Public Function RoundMoreClose(ByRef Value As Single, ByVal NumberDigits As Integer) As Single
-        Dim dcp, dOrder As Single
-        dcp = Math.Abs(Value)
-        dOrder = Order(dcp)
-        dcp = CSng(Int(dcp / Math.Pow(10, dOrder - NumberDigits)))
-        RoundMoreClose = CSng(dcp * Math.Pow(10, dOrder - NumberDigits))
+        Dim AbsValue, ValueOrder As Single
+        AbsValue = Math.Abs(Value)
+        ValueOrder = Order(AbsValue)
+        AbsValue = CSng(Int(AbsValue / Math.Pow(10, ValueOrder - NumberDigits)))
+        RoundMoreClose = CSng(AbsValue * Math.Pow(10, ValueOrder - NumberDigits))
         If Value < 0 Then RoundMoreClose = -RoundMoreClose
     End Function
 
@@ -1817,39 +1817,39 @@ Public Class BVMathFunctions
     ''' - Revisado el 08/03/2007
     ''' </remarks>
     Public Function RoundLog(ByRef Value As Single, ByVal blnRoundUp As Boolean) As Single
-        Dim dcx, dxx As Single
-        dcx = Value : dxx = Order(dcx) ' Only want order of magnitude
-        ' dcx is the mantissa in [1, 10), and the branches below pick the next step in the 0.5, 1,
-        ' 2, 5, 10 series. 347 gives 500 rounding up and 200 rounding down. 0 has order 1, giving
+        Dim Mantissa, ValueOrder As Single
+        Mantissa = Value : ValueOrder = Order(Mantissa) ' Only want order of magnitude
+        ' Mantissa is in [1, 10), and the branches below pick the next step in the 0.5, 1, 2, 5, 10
+        ' series. 347 gives 500 rounding up and 200 rounding down. 0 has order 1, giving
         ' 5 up and 2 down.
-        dcx = CSng(dcx / Math.Pow(10, dxx))
+        Mantissa = CSng(Mantissa / Math.Pow(10, ValueOrder))
 
         If blnRoundUp Then
-            If dcx <= 0.5 Then
-                Return CSng(0.5 * Math.Pow(10, dxx))
-            ElseIf dcx <= 1 Then
-                Return CSng(1 * Math.Pow(10, dxx))
-            ElseIf dcx <= 2 Then
-                Return CSng(2 * Math.Pow(10, dxx))
-            ElseIf dcx <= 5 Then
-                Return CSng(5 * Math.Pow(10, dxx))
-            ElseIf dcx <= 10 Then
-                Return CSng(10 * Math.Pow(10, dxx))
+            If Mantissa <= 0.5 Then
+                Return CSng(0.5 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa <= 1 Then
+                Return CSng(1 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa <= 2 Then
+                Return CSng(2 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa <= 5 Then
+                Return CSng(5 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa <= 10 Then
+                Return CSng(10 * Math.Pow(10, ValueOrder))
             Else
                 System.Diagnostics.Debugger.Break()
                 Return 1000 'error
             End If
         Else
-            If dcx < 0.5 Then
-                Return CSng(0.2 * Math.Pow(10, dxx))
-            ElseIf dcx < 1 Then
-                Return CSng(0.5 * Math.Pow(10, dxx))
-            ElseIf dcx < 2 Then
-                Return CSng(1 * Math.Pow(10, dxx))
-            ElseIf dcx < 5 Then
-                Return CSng(2 * Math.Pow(10, dxx))
-            ElseIf dcx < 10 Then
-                Return CSng(5 * Math.Pow(10, dxx))
+            If Mantissa < 0.5 Then
+                Return CSng(0.2 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa < 1 Then
+                Return CSng(0.5 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa < 2 Then
+                Return CSng(1 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa < 5 Then
+                Return CSng(2 * Math.Pow(10, ValueOrder))
+            ElseIf Mantissa < 10 Then
+                Return CSng(5 * Math.Pow(10, ValueOrder))
             Else
                 System.Diagnostics.Debugger.Break()
                 Return 1000 'error

@@ -112,7 +112,7 @@ Public Class BraleBex
     ' Salida: Numero formato ALLOCHAR$ en forma simplificada
     '       o: ALLOCHAR$ -> String with multiples factors
     Public Function Multiplos(ByRef Valor As Double, ByVal CifrasSign As Integer, ByVal TypeOfCifres As TypeOfDecimales) As String
-        Dim K As Single, K2 As Single, NumeroOrden As Single, StrErr As String
+        Dim K As Single, NumeroOrden As Single, StrNumber As String
         Dim NumeroAbs As Double
         Dim RetStr As String
         NumeroAbs = Math.Abs(Valor)
@@ -127,56 +127,54 @@ Public Class BraleBex
             ' rounding. In the K band, 4700 with CifrasSign 2 gives Int(4700*100/1000)/100 = 4.7,
             ' shown as "4.7K".
             K = 10 ^ CifrasSign
-            K2 = K / 10
         Else
-            K2 = 1000
             ' With zero or negative CifrasSign, only whole units of the chosen prefix are kept.
             K = 1
         End If
 
         If NumeroAbs < 1! Then
             If NumeroOrden < -9! Then
-                StrErr = Int(Abs(NumeroAbs) * K * 1.0E+12) / K
-                RetStr = StrErr & "p"
+                StrNumber = Int(Abs(NumeroAbs) * K * 1.0E+12) / K
+                RetStr = StrNumber & "p"
             ElseIf NumeroOrden < -6! Then
-                StrErr = Int(Abs(NumeroAbs) * K * 1.0E+09!) / K
-                RetStr = StrErr & "n"
+                StrNumber = Int(Abs(NumeroAbs) * K * 1.0E+09!) / K
+                RetStr = StrNumber & "n"
             ElseIf NumeroOrden < -3! Then
-                StrErr = Int(Abs(NumeroAbs) * K * 1.0E+06!) / K
-                RetStr = StrErr & "u"
+                StrNumber = Int(Abs(NumeroAbs) * K * 1.0E+06!) / K
+                RetStr = StrNumber & "u"
             ElseIf NumeroOrden < 0! Then
-                StrErr = Int(Abs(NumeroAbs) * K * 1000!) / K
-                RetStr = StrErr & "m"
+                StrNumber = Int(Abs(NumeroAbs) * K * 1000!) / K
+                RetStr = StrNumber & "m"
             Else
                 RetStr = CStr(NumeroAbs)
             End If
         ElseIf NumeroOrden < 3! Then
             If CifrasSign > 0 Then
-                StrErr = Int(NumeroAbs * K) / K
+                StrNumber = Int(NumeroAbs * K) / K
             Else
-                StrErr = NumeroAbs * 10 / 10
+                StrNumber = NumeroAbs * 10 / 10
             End If
-            RetStr = StrErr
+            RetStr = StrNumber
         ElseIf NumeroOrden < 6! Then
-            StrErr = Int(NumeroAbs * K / 1000!) / K
-            RetStr = StrErr & "K"
+            StrNumber = Int(NumeroAbs * K / 1000!) / K
+            RetStr = StrNumber & "K"
         ElseIf NumeroOrden < 9! Then
-            StrErr = Int(NumeroAbs * K / 1.0E+06!) / K
-            RetStr = StrErr & "M"
+            StrNumber = Int(NumeroAbs * K / 1.0E+06!) / K
+            RetStr = StrNumber & "M"
         ElseIf NumeroOrden < 12! Then
-            StrErr = Int(NumeroAbs * K / 1.0E+09!) / K
-            RetStr = StrErr & "G"
+            StrNumber = Int(NumeroAbs * K / 1.0E+09!) / K
+            RetStr = StrNumber & "G"
         ElseIf NumeroOrden < 15! Then
-            StrErr = Int(NumeroAbs * K / 1.0E+12!) / K
-            RetStr = StrErr & "T"
+            StrNumber = Int(NumeroAbs * K / 1.0E+12!) / K
+            RetStr = StrNumber & "T"
         Else
             ' Orders of 15 and above get no prefix letter.
             If CifrasSign > 0 Then
-                StrErr = Int(NumeroAbs * 10 ^ CifrasSign) / 10 ^ CifrasSign
-                RetStr = StrErr
+                StrNumber = Int(NumeroAbs * 10 ^ CifrasSign) / 10 ^ CifrasSign
+                RetStr = StrNumber
             Else
-                StrErr = NumeroAbs * 10 / 10
-                RetStr = StrErr
+                StrNumber = NumeroAbs * 10 / 10
+                RetStr = StrNumber
             End If
         End If
         ' Only the sign of Valor is restored here; every band above works on the absolute value.

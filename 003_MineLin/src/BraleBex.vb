@@ -173,7 +173,7 @@ Public Class BraleBex
                 Multiplos = StrTemp & "T"
             Else
                 If CifrasSign > 0 Then
-                    StrTemp = CStr(Int(CType(Abs_Valor, Double) * System.Math.Pow(10, CifrasSign)) / System.Math.Pow(10, CifrasSign))
+                    StrTemp = CStr(Int(Abs_Valor * System.Math.Pow(10, CifrasSign)) / System.Math.Pow(10, CifrasSign))
                     Multiplos = StrTemp
                 Else
                     StrTemp = CStr(Abs_Valor * 10 / 10)
