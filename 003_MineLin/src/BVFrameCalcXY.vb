@@ -67,7 +67,7 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
       ' The frame is the plot area plus fixed margins: 50 px left, 10 top, 10 right and 30 bottom
       ' for labels. For example, a plot of (100,50,400,300) gives a frame of (50,40,460,340).
       ' FrameRectangle applies the inverse, and both setters must keep the same numbers.
-      RectWorld = New Rectangle(RectPoints.Left - 50, RectPoints.Top - 10, RectPoints.Width + 10 + 50, RectPoints.Height + 30 + 10)
+      RectWorld = New Rectangle(RectPoints.Left - XLabelsWidth, RectPoints.Top - FrameBorders, RectPoints.Width + FrameBorders + XLabelsWidth, RectPoints.Height + YLabelsHeight + FrameBorders)
       If intIsHorizontal Then
         intScreenMax = RectPoints.Right
         intScreenMin = RectPoints.Left
@@ -95,7 +95,7 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
     End Get
     Set(ByVal tmpRect As Rectangle)
       RectWorld = tmpRect
-      RectPoints = New Rectangle(RectWorld.Left + 50, RectWorld.Top + 10, RectWorld.Width - 10 - 50, RectWorld.Height - 30 - 10)
+      RectPoints = New Rectangle(RectWorld.Left + XLabelsWidth, RectWorld.Top + FrameBorders, RectWorld.Width - FrameBorders - XLabelsWidth, RectWorld.Height - YLabelsHeight - FrameBorders)
       If intIsHorizontal Then
         intScreenMax = RectPoints.Right
         intScreenMin = RectPoints.Left
@@ -322,7 +322,7 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
           ' 14, Botton gives y 365, Center gives 358 and Top gives one pixel under the plot.
           y = RectWorld.Bottom - sizeLbl.Height - 1
         ElseIf VAlignment = EVAlignment.Center Then
-          y = RectWorld.Bottom - (30 + sizeLbl.Height) / 2
+          y = RectWorld.Bottom - (YLabelsHeight + sizeLbl.Height) / 2
         ElseIf VAlignment = EVAlignment.Top Then
           y = RectPoints.Bottom + 1
         End If
@@ -346,11 +346,11 @@ Public Class BVFrameCalcXY : Inherits BVFrameCalcBase
         End If
         If HAlignment = EHAlignment.Rigth Then
           ' Labels are right-aligned against the end of the frame's left margin, 50 pixels wide.
-          x = RectWorld.Left + 50 - sizeLbl.Width
+          x = RectWorld.Left + XLabelsWidth - sizeLbl.Width
         ElseIf HAlignment = EHAlignment.Center Then
-          x = RectWorld.Left + (50 - sizeLbl.Width) * 0.5
+          x = RectWorld.Left + (XLabelsWidth - sizeLbl.Width) * 0.5
         ElseIf HAlignment = EHAlignment.Left Then
-          x = RectWorld.Left + 10
+          x = RectWorld.Left + FrameBorders
         End If
         intGraph.DrawString(tmpLabel, drawFont, drawBrush, x, y)
       Next i
@@ -402,16 +402,16 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
         ' returns 1.0E+30 as an off-range marker.
         CalcInvToString = (Value - POriginOrdinate) / PEscale
       Else
-        CalcInvToString = 1.0E+30
+        CalcInvToString = BVMathFunctions.intOverflow
       End If
     ElseIf intAxisType = EAxisType.Logarithmic Then
       If PEscale <> 0 Then
         CalcInvToString = System.Math.Pow(10.0#, ((Value - POriginOrdinate) / PEscale))
       Else
         If (Value - POriginOrdinate) > 0 Then
-          CalcInvToString = 1.0E+30
+          CalcInvToString = BVMathFunctions.intOverflow
         Else
-          CalcInvToString = -1.0E+30
+          CalcInvToString = -BVMathFunctions.intOverflow
         End If
       End If
     ElseIf intAxisType = EAxisType.Decibell Then
@@ -421,9 +421,9 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
         CalcInvToString = System.Math.Pow(10.0#, (0.05F * (Value - POriginOrdinate) / PEscale)) & "dB"
       Else
         If (Value - POriginOrdinate) > 0 Then
-          CalcInvToString = 1.0E+30 & "dB"
+          CalcInvToString = BVMathFunctions.intOverflow & "dB"
         Else
-          CalcInvToString = -1.0E+30 & "dB"
+          CalcInvToString = -BVMathFunctions.intOverflow & "dB"
         End If
       End If
     Else
@@ -441,9 +441,9 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
         CalcInv = System.Math.Pow(10.0#, ((Value - POriginOrdinate) / PEscale))
       Else
         If (Value - POriginOrdinate) > 0 Then
-          CalcInv = 1.0E+30
+          CalcInv = BVMathFunctions.intOverflow
         Else
-          CalcInv = -1.0E+30
+          CalcInv = -BVMathFunctions.intOverflow
         End If
       End If
     ElseIf intAxisType = EAxisType.Decibell Then
@@ -451,9 +451,9 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
         CalcInv = System.Math.Pow(10.0#, (0.05F * (Value - POriginOrdinate) / PEscale))
       Else
         If (Value - POriginOrdinate) > 0 Then
-          CalcInv = 1.0E+30
+          CalcInv = BVMathFunctions.intOverflow
         Else
-          CalcInv = -1.0E+30
+          CalcInv = -BVMathFunctions.intOverflow
         End If
       End If
     Else
@@ -471,7 +471,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
       If Value > 0 Then
         Calc = PEscale * System.Math.Log10(Value) + POriginOrdinate
       Else
-        Calc = -1.0E+30
+        Calc = -BVMathFunctions.intOverflow
       End If
     ElseIf intAxisType = EAxisType.Decibell Then
       ' Abs makes the sign of the value ignored on a dB scale.
@@ -642,7 +642,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
             If VAlignment = EVAlignment.Botton Then
               y = RectWorld.Bottom - sizeLbl.Height - 1
             ElseIf VAlignment = EVAlignment.Center Then
-              y = RectWorld.Bottom - (30 + sizeLbl.Height) / 2
+              y = RectWorld.Bottom - (YLabelsHeight + sizeLbl.Height) / 2
             ElseIf VAlignment = EVAlignment.Top Then
               y = RectPoints.Bottom + 1
             End If
@@ -692,11 +692,11 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
               y = tmp - sizeLbl.Height
             End If
             If HAlignment = EHAlignment.Rigth Then
-              x = RectWorld.Left + 50 - sizeLbl.Width
+              x = RectWorld.Left + XLabelsWidth - sizeLbl.Width
             ElseIf HAlignment = EHAlignment.Center Then
-              x = RectWorld.Left + (50 - sizeLbl.Width) * 0.5
+              x = RectWorld.Left + (XLabelsWidth - sizeLbl.Width) * 0.5
             ElseIf HAlignment = EHAlignment.Left Then
-              x = RectWorld.Left + 10
+              x = RectWorld.Left + FrameBorders
             End If
             If i = 0 Then
               intGraph.DrawLine(PenAxis, RectPoints.Right, tmp, RectPoints.Left, tmp)
@@ -767,7 +767,7 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
             If VAlignment = EVAlignment.Botton Then
               y = RectWorld.Bottom - sizeLbl.Height - 1
             ElseIf VAlignment = EVAlignment.Center Then
-              y = RectWorld.Bottom - (30 + sizeLbl.Height) / 2
+              y = RectWorld.Bottom - (YLabelsHeight + sizeLbl.Height) / 2
             ElseIf VAlignment = EVAlignment.Top Then
               y = RectPoints.Bottom + 1
             End If
@@ -805,11 +805,11 @@ Public Class BVFrameCalcXYNew : Inherits BVFrameCalcXY
             tmpLabel = objStrMath.Multiplos(intSignificant2, intSignificant, BraleBex.TypeOfDecimales.TDecimales)
             sizeLbl = intGraph.MeasureString(tmpLabel, drawFont)
             If HAlignment = EHAlignment.Rigth Then
-              x = RectWorld.Left + 50 - sizeLbl.Width
+              x = RectWorld.Left + XLabelsWidth - sizeLbl.Width
             ElseIf HAlignment = EHAlignment.Center Then
-              x = RectWorld.Left + (50 - sizeLbl.Width) * 0.5
+              x = RectWorld.Left + (XLabelsWidth - sizeLbl.Width) * 0.5
             ElseIf HAlignment = EHAlignment.Left Then
-              x = RectWorld.Left + 10
+              x = RectWorld.Left + FrameBorders
             End If
             If VAlignment = EVAlignment.Botton Then
               y = PointL

@@ -76,7 +76,7 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
             ' Example: frame 0,0,400,300 gives plot 50,10,340,260 (Right 390, Bottom 270). These
             ' margins must match the inverse in DrawingRectangle and the 50/10 offsets in
             ' ResizePoints.
-            Me.RectPoints = New Rectangle(Me.RectWorld.Left + 50, Me.RectWorld.Y + 10, Me.RectWorld.Width - 10 - 50, Me.RectWorld.Height - 30 - 10)
+            Me.RectPoints = New Rectangle(Me.RectWorld.Left + XLabelsWidth, Me.RectWorld.Y + FrameBorders, Me.RectWorld.Width - FrameBorders - XLabelsWidth, Me.RectWorld.Height - YLabelsHeight - FrameBorders)
             Me.intFrameCalcX.FrameRectangle = Me.RectWorld
             Me.intFrameCalcY.FrameRectangle = Me.RectWorld
             Me.intUsedScaleX.ScreenMax = Me.RectPoints.Right
@@ -103,7 +103,7 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
 
         Set(ByVal Value As System.Drawing.Rectangle)
             Me.RectPoints = Value
-            Me.RectWorld = New Rectangle(Me.RectPoints.Left - 50, Me.RectPoints.Y - 10, Me.RectPoints.Width + 10 + 50, Me.RectPoints.Height + 30 + 10)
+            Me.RectWorld = New Rectangle(Me.RectPoints.Left - XLabelsWidth, Me.RectPoints.Y - FrameBorders, Me.RectPoints.Width + FrameBorders + XLabelsWidth, Me.RectPoints.Height + YLabelsHeight + FrameBorders)
             Me.intFrameCalcX.DrawingRectangle = Me.RectPoints
             Me.intFrameCalcY.DrawingRectangle = Me.RectPoints
             Me.intUsedScaleX.ScreenMax = Me.RectPoints.Right
@@ -723,8 +723,8 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
         For Index = 0 To v.GetUpperBound(0)
             ' Scales each point about (50,10), the plot origin when the frame sits at 0,0.
             ' Example: x 150 with factor 2 becomes 250. The array is changed in place.
-            v(Index).X = ((v(Index).X - 50) * ScaleFactorX) + 50
-            v(Index).Y = ((v(Index).Y - 10) * ScaleFactorY) + 10
+            v(Index).X = ((v(Index).X - XLabelsWidth) * ScaleFactorX) + XLabelsWidth
+            v(Index).Y = ((v(Index).Y - FrameBorders) * ScaleFactorY) + FrameBorders
         Next
     End Sub
 
