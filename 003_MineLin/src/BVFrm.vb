@@ -456,20 +456,20 @@ Public Class BVFrm
     End Sub
 
     Private Sub CboStr2ParseUpdate()
-        ' Addnew ends True when the text already appears in the list. Only a text not found is
+        ' Found ends True when the text already appears in the list. Only a text not found is
         ' appended.
-        Dim Addnew As Boolean = False
+        Dim Found As Boolean = False
         If CboString2Parse.Items.Count > 0 Then
 
             For i As Integer = 0 To CboString2Parse.Items.Count - 1
                 If CboString2Parse.Text = CboString2Parse.Items(i) Then
-                    Addnew = True
+                    Found = True
                     Exit For
                 End If
             Next
 
         End If
-        If Not Addnew Then
+        If Not Found Then
             Dim strNew As String = CboString2Parse.Text
             If CboString2Parse.Items.Count > 5 Then
                 CboString2Parse.Items.RemoveAt(1)

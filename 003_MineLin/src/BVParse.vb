@@ -370,7 +370,7 @@ Public Class BVParse
         Return 0.5 * (Y2 - Y1) / dx
     End Function
     Public Function DoIntegral(ByVal ArrayEcuation(,) As VarEcuation, ByRef IntegralValue As Single, ByVal A As Single, ByVal B As Single, ByVal n As Single) As Integer
-        Dim dx, rad As Single
+        Dim dx As Single
         Dim i As Integer
         Dim Suma As Single
         Dim RealPartA, RealPartB As Single
@@ -394,13 +394,10 @@ Public Class BVParse
 
     End Function
     Public Function DerivadeNDegree(ByVal X1 As Single, ByVal dx As Single, ByVal Degree As Integer, ByVal ArrayEcuation() As VarEcuation) As Single
-        Dim Suma As Single
         Dim Y1 As Single
         Dim Y2 As Single
         Dim Y3 As Single
-        Dim k As Integer
         Dim i As Integer
-        Dim tmpN As Single
         If Degree = 1 Then
             Y1 = Calc(X1 - dx, 0).Real
             Y2 = Calc(X1 + dx, 0).Real
@@ -458,7 +455,7 @@ Public Class BVParse
     ''' dot. The loops also end when blnStop is set or after 51 replacements.
     ''' </summary>
     Private Function ReplaceComas(ByRef StrEcuat As String) As String
-        Dim strTmp, strTmp2 As String
+        Dim strTmp As String
         Dim sngTmp As Single
         Dim caret, z As Integer
         Try
@@ -720,8 +717,6 @@ Public Class BVParse
         Dim caret As Integer
         Dim tmpStr As String
         Dim OpSgn As TypeOperation
-        Dim blnTrue As Boolean
-        Dim enuOfNumberTmp As TypeOfVar
         'This fcn discover the different terms in the ecuation
         'If the ecuation is like sin(x/y) or csc(-y) then GetFactors() is called
 
@@ -938,7 +933,6 @@ Public Class BVParse
     ''' because "a)+(b" fails, which also leaves an error code in OpResult.
     ''' </summary>
     Private Function ExtractParentesis(ByVal strEcuation As String) As String
-        Dim tmpStr As String
         Dim tmpCalc As String
         Dim intTmp As Integer
 
@@ -961,7 +955,6 @@ Public Class BVParse
     Private Function GetNewSubEcuation(ByRef intOpCounter As Integer) As String
         Dim TmpStr As String
         Dim TmpStr2 As String
-        Dim strTmp3 As String
         Dim enuTypeOf As TypeOfVar
         Do
             ' Running past the last node returns "", which DoParse reads as a finished parse.
@@ -1048,7 +1041,7 @@ Public Class BVParse
     ''' </summary>
     Private Function FindMoreSignificantOperator(ByVal Str2Eval As String) As String
         Dim strTmp, strTmp2 As String
-        Dim Ubaund As Integer
+        Dim OperatorLength As Integer
         Dim caret As Integer
         Dim Parentesis As Boolean
         Dim J As Integer
@@ -1114,7 +1107,7 @@ Public Class BVParse
                     J = 50
                     Exit Do
                 End If
-                Ubaund = Len(strTmp2)
+                OperatorLength = Len(strTmp2)
                 Do
                     ' For +, -, * and / the search starts at position 2, so a leading sign is not
                     ' taken as an operator.
@@ -1130,7 +1123,7 @@ Public Class BVParse
                         If J > 4 Then
                             FindMoreSignificantOperator = "Func"
                         Else
-                            FindMoreSignificantOperator = Mid(strTmp, caret, Ubaund)
+                            FindMoreSignificantOperator = Mid(strTmp, caret, OperatorLength)
                         End If
                         Exit Function
                     End If
@@ -1156,11 +1149,9 @@ Public Class BVParse
     ' This function is the most important. Really calculate the different operations from
     ' the simplest to the most significant.
     Private Function DoOperation(ByRef ArrayValue() As ComplexBinomical, ByRef Operation As TypeOperation, ByRef CurrentOp As Integer, ByRef NLastOperation As Integer) As Integer
-        Dim TmpVal As ComplexBinomical
         Dim intTmp As Integer
         Dim Pointer As Integer
 
-        Dim objPol1, objPol2 As ComplexPolar
         Try
             intTmp = 0
             Pointer = NLastOperation
@@ -1313,7 +1304,6 @@ Public Class BVParse
     End Function
 
     Private Function DoOperation(ByRef ArrayValue() As ComplexPolar, ByRef Operation As TypeOperation, ByRef CurrentOp As Integer, ByRef NLastOperation As Integer) As Integer
-        Dim objPol1, objPol2 As ComplexPolar
         Dim objBin1 As ComplexBinomical
         Dim Pointer As Integer
 
@@ -1462,7 +1452,7 @@ Public Class BVParse
     ''' </summary>
     Private Function ExtractFunction(ByVal Str2Eval As String, ByVal intCurrOp As Integer, ByVal intLinkParent As Integer) As String
         Dim strTmp, strTmp2 As String
-        Dim Ubaund As Integer
+        Dim OperatorLength As Integer
         Dim caret As Integer
         Dim Parentesis As Boolean
         Dim J As Integer
@@ -1531,7 +1521,7 @@ Public Class BVParse
                 J = 50
                 Exit Do
             End If
-            Ubaund = Len(strTmp2)
+            OperatorLength = Len(strTmp2)
             Do
                 ' caret starts at 0 and is reset after each name, so every name is searched from
                 ' the start.
@@ -1546,7 +1536,7 @@ Public Class BVParse
                     ' Keeps what lies between the name's "(" and the last character: for
                     ' "cos(2*x)" this is Mid(s, 5, 3) = "2*x". The call must therefore end the
                     ' text.
-                    strTmp = Mid(Str2Eval, caret + Ubaund, Len(Str2Eval) - caret - Ubaund)
+                    strTmp = Mid(Str2Eval, caret + OperatorLength, Len(Str2Eval) - caret - OperatorLength)
                     ArrayEcuation(ArrayEcuationUBound).Expresion = strTmp
                     ' Operation is J + 5, so this lookup order must match TypeOperation. For
                     ' example, sin( is 1 and gives OpSin = 6, and sgn( is 20 and gives OpSgn = 25.
@@ -1589,13 +1579,9 @@ Public Class BVParse
 
             Dim i As Short
             Dim j As Short
-            Dim J2 As Short
-            Dim m As Short
             Dim TmpVal As ComplexBinomical()
-            Dim Str2Eval As String
             Dim C As TypeOperation
             Dim c2 As Short
-            Dim c3 As Short
 
             Dim objPar As Parameters
 
@@ -1725,14 +1711,9 @@ Public Class BVParse
 
             Dim i As Integer
             Dim j As Integer
-            Dim k As Integer
-            Dim m As Integer
             Dim TmpVal As ComplexBinomical()
-            Dim Str2Eval As String
             Dim C As TypeOperation
             Dim c2 As Integer
-            Dim Cont As Integer
-            Dim c3 As Integer
 
             i = ArrayEcuationUBound
             ReDim TmpVal(i)
@@ -1840,15 +1821,9 @@ Public Class BVParse
             End If
             Dim i As Integer
             Dim j As Integer
-            Dim k As Integer
-            Dim m As Integer
-            Dim n As Integer
             Dim TmpVal As ComplexPolar()
-            Dim Str2Eval As String
             Dim C As TypeOperation
             Dim c2 As Integer
-            Dim Cont As Integer
-            Dim c3 As Integer
 
             i = ArrayEcuationUBound
             ReDim TmpVal(i)
@@ -1974,14 +1949,9 @@ Public Class BVParse
 
             Dim i As Integer
             Dim j As Integer
-            Dim k As Integer
-            Dim m As Integer
             Dim TmpVal As ComplexBinomical()
-            Dim Str2Eval As String
             Dim C As TypeOperation
             Dim c2 As Integer
-            Dim Cont As Integer
-            Dim c3 As Integer
 
             i = ArrayEcuationUBound
             ReDim TmpVal(i)
@@ -2110,8 +2080,6 @@ Public Class BVParse
         Dim i As Integer
         Dim caret As Integer
         Dim enuTypeOfCurrExp As TypeOfVar
-        Dim NextEnuVar As TypeOfVar
-        Dim ModNext As Boolean
         Dim enuTemp As TypeOfFunction
         Dim TmpStr As String
 
@@ -2472,7 +2440,6 @@ Public Class BVParse
     ''' </summary>
     Private Function FindParamPosition(ByVal ParamName As String) As Integer
         Dim i As Integer
-        Dim objParam As Parameters
         For i = 0 To Param.Count - 1
             If ParamName = DirectCast(Param(i), Parameters).Name Then
                 Return i

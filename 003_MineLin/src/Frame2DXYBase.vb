@@ -734,11 +734,11 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
     ''' ArrayLines(0) of the current graph is rescaled.
     ''' </summary>
     Protected Overloads Sub Resize()
-        Dim Ifactorx As Single = Me.RectWorld.Width
-        Dim Ifactory As Single = Me.RectWorld.Height
+        Dim FactorX As Single = Me.RectWorld.Width
+        Dim FactorY As Single = Me.RectWorld.Height
         Me.FrameRectangle = New Rectangle(0, 0, Me.RenderControl.Width, Me.RenderControl.Height)
-        Ifactorx = Me.RectWorld.Width / Ifactorx
-        Ifactory = Me.RectWorld.Height / Ifactory
+        FactorX = Me.RectWorld.Width / FactorX
+        FactorY = Me.RectWorld.Height / FactorY
 
         ' GUtil is rebuilt below because it holds the Graphics being replaced.
         Me.BmpValues = New Bitmap(Me.RenderControl.Width, Me.RenderControl.Height)
@@ -752,7 +752,7 @@ Public MustInherit Class Frame2DXYBase : Inherits Frame2DBase : Implements IFram
         If Not (Me.intCurrentGraph Is Nothing) Then
             Dim v() As PointF
             v = CType(Me.intCurrentGraph.ArrayLines(0), PointF())
-            Me.ResizePoints(v, Ifactorx, Ifactory)
+            Me.ResizePoints(v, FactorX, FactorY)
         End If
         ' Clearing the flag makes OnPaint do this only once per resize.
         Me.wasResized = False

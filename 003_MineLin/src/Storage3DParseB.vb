@@ -126,7 +126,6 @@ Public Class Storage3DParseB
         Dim i As Short
         Dim dIniX As Single
         dIniX = intScaleX.GetMin
-        Dim dIniY As Single
         Dim j As Short
         Dim intMaxX As Short
         Dim intMaxY As Short
