@@ -1,6 +1,3 @@
-Imports MineLin.Variables
-
-
 #Region "Base Classes"
 
 Public Class StrVariable

@@ -1,6 +1,5 @@
 Option Strict Off
 Option Explicit On 
-Imports BVMathLibrary
 ''' <summary>
 ''' Axis engine for one linear axis, horizontal or vertical. Grid lines sit at round multiples of a
 ''' step chosen from the span, with numeric labels in the frame margins.

@@ -1,7 +1,6 @@
 Imports System.Math
 Imports Microsoft.DirectX
 Imports Microsoft.DirectX.Direct3D
-Imports Microsoft.DirectX.Direct3DX
 
 ''' <summary>
 ''' Parses one formula into the flat node list ArrayEcuation and evaluates it for given variable

@@ -1,5 +1,4 @@
 Option Strict On
-Imports System.Diagnostics
 Imports System.Timers
 Imports System.Math
 

@@ -1,6 +1,5 @@
 Option Explicit On
 Option Strict On ' this prevents Changiung automatically from one type to other
-Imports System
 Imports System.Math ' incluimos la librería de funciones para usarla con más comodidad
 
 ''' <summary>

@@ -1,5 +1,3 @@
-Imports CMaths
-
 Partial Public MustInherit Class Frame2DBase
     Implements System.IDisposable
     Implements IFrameOfVisor

@@ -1,6 +1,5 @@
 Option Explicit On 
 Option Strict On
-Imports System.Drawing
 Imports System.Math ' incluimos la librería de funciones para usarla con más comodidad
 
 ''' <summary>

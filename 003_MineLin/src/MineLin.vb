@@ -1,7 +1,3 @@
-Imports System.Drawing
-
-Imports MineLin.BVGraphics
-
 #Region "General Enumerations"
 
 #Region "For Visor Namespace"

@@ -1,4 +1,3 @@
-Imports System.Drawing
 ''' <summary>
 ''' A complex value Z plus a Point XY. The complex members forward to Z, so storage form and
 ''' conversion rules are those of ComplexUndefinied.

@@ -1,11 +1,9 @@
 Imports MineLin.BV2DColors
 Imports MineLin.GraphColorMode
-Imports MineLin.EColorMode
 Imports MineLin.EAxisType
 Imports MineLin.SubGraphType
 Imports MineLin.EZoomBack
 Imports MineLin.GraphShow
-Imports System.Drawing
 Imports System.Windows.Forms
 
 Public Class Visor2DMultiGraph
