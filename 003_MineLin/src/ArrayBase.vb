@@ -685,7 +685,7 @@ ReadOnly Property GetMax() As Object Implements IBVScaleReadOnly.GetMax
 Get
 ' Falls back to the second stored maximum when MaxValue is not below Single.MaxValue
 ' plus OverFlowRange.
-If MaxValue < Single.MaxValue + clsBVMathFunc.OverFlowRange Then
+If MaxValue < Single.MaxValue + BVMathFunctions.OverFlowRange Then
 Return MaxValue
 Else
 Return intSecondMaxValue
@@ -695,7 +695,7 @@ End Property
 
 ReadOnly Property GetMin() As Object Implements IBVScaleReadOnly.GetMin
 Get
-If MinValue > Single.MinValue - clsBVMathFunc.OverFlowRange Then
+If MinValue > Single.MinValue - BVMathFunctions.OverFlowRange Then
 Return MinValue
 
 Else
