@@ -135,7 +135,7 @@ Public Class D3DVisor3DU
             ' CType throws InvalidCastException for any other storage type, so the Else branch is
             ' reached only when Value is Nothing. A storage that is replaced is no longer heard.
             If SU IsNot Nothing AndAlso SU IsNot Value Then RemoveHandler SU.OnDataChanged, AddressOf OnDataChanged
-            SU = CType(CType(Value, IStorage3DUnd), Storage3DParseU)
+            SU = CType(Value, Storage3DParseU)
             If Not SU Is Nothing Then
                 ' Setting the same storage Id again does nothing, so OnDataChanged is attached
                 ' once per new Id. Later data arrives through that handler.
@@ -258,7 +258,7 @@ Public Class D3DVisor3DU
 #Region "Metodos Privados"
     Protected Sub OnDataChanged(ByVal sender As Object, ByVal e As System.EventArgs)
         ' sender must be a Storage3DParseU; any other type makes CType throw.
-        SU = CType(CType(sender, IStorage3DUnd), Storage3DParseU)
+        SU = CType(sender, Storage3DParseU)
         If Not SU Is Nothing Then
             ' A formula that does not parse leaves the last surface and its scale as they were.
             If SU.ParseResult <> TypeOfParseError.ParseOk Then Exit Sub
