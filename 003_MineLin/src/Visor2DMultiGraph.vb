@@ -468,9 +468,9 @@ Public Class Visor2DMultiGraph
 
     Protected Function GetFirstFrame(ByVal CreateIfNecesary As Boolean) As IFrameOfVisor
         If intFrameN.Count > 0 Then
-            Dim Auximp(intFrameN.Count - 1) As IFrameOfVisor
-            ArrFrames.Values.CopyTo(Auximp, 0)
-            Me.intFrameN = Auximp(0)
+            Dim Frames(intFrameN.Count - 1) As IFrameOfVisor
+            ArrFrames.Values.CopyTo(Frames, 0)
+            Me.intFrameN = Frames(0)
         Else
             Debugger.Break()
             If CreateIfNecesary Then
@@ -492,9 +492,9 @@ Public Class Visor2DMultiGraph
             End If
 
             If intFrameN.ArrGraphs.Count > 0 Then
-                Dim AuxOut(intFrameN.ArrGraphs.Count - 1) As GraphOfVisor2D
-                intFrameN.ArrGraphs.Values.CopyTo(AuxOut, 0)
-                Me.intGraphN = AuxOut(0)
+                Dim Graphs(intFrameN.ArrGraphs.Count - 1) As GraphOfVisor2D
+                intFrameN.ArrGraphs.Values.CopyTo(Graphs, 0)
+                Me.intGraphN = Graphs(0)
             End If
 
             If intGraphN Is Nothing Then
@@ -1183,7 +1183,7 @@ Public Class Visor2DMultiGraph
     ''' without graphs. Every graph must have a storage.
     ''' </summary>
     Public Sub FindGralFrameScaleValues()
-        Dim AUXGRAPH() As GraphOfVisor2D, ObjGraph As GraphOfVisor2D
+        Dim Graphs() As GraphOfVisor2D, ObjGraph As GraphOfVisor2D
         Dim objStorage As IStorage
         Dim ScaleAuxX As BVScale
         Dim ScaleAuxD As BVScale
@@ -1199,12 +1199,12 @@ Public Class Visor2DMultiGraph
             '-----------------------------------------
             'Values for Global frame (objUsedScaleXR)
             '-----------------------------------------
-            ReDim AUXGRAPH(intFrameN.ArrGraphs.Count - 1)
+            ReDim Graphs(intFrameN.ArrGraphs.Count - 1)
 
-            intFrameN.ArrGraphs.Values.CopyTo(AUXGRAPH, 0)
+            intFrameN.ArrGraphs.Values.CopyTo(Graphs, 0)
 
-            For i As Integer = 0 To AUXGRAPH.GetUpperBound(0)
-                ObjGraph = AUXGRAPH(i)
+            For i As Integer = 0 To Graphs.GetUpperBound(0)
+                ObjGraph = Graphs(i)
                 objStorage = ObjGraph.ObjStorage
 
                 ScaleAuxX.StorageMax(objStorage.ScaleX.Max)
@@ -1250,12 +1250,12 @@ Public Class Visor2DMultiGraph
     Protected Sub UpdatePointsArrays()
 
         If intFrameN.ArrGraphs.Count > 0 Then
-            Dim AUXGRAPH(intFrameN.ArrGraphs.Count - 1) As GraphOfVisor2D
-            intFrameN.ArrGraphs.Values.CopyTo(AUXGRAPH, 0)
+            Dim Graphs(intFrameN.ArrGraphs.Count - 1) As GraphOfVisor2D
+            intFrameN.ArrGraphs.Values.CopyTo(Graphs, 0)
             Dim ObjGraph As GraphOfVisor2D
             Dim objStorage As IStorage
-            For i As Integer = 0 To AUXGRAPH.GetUpperBound(0)
-                ObjGraph = AUXGRAPH(i)
+            For i As Integer = 0 To Graphs.GetUpperBound(0)
+                ObjGraph = Graphs(i)
                 objStorage = ObjGraph.ObjStorage
                 ' A serial graph has no storage and places its own samples.
                 If objStorage Is Nothing Then Continue For
