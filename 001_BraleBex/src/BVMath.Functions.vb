@@ -18,7 +18,7 @@ Public Class BVMathFunctions
     ''' These are set by CalcAngle, the log helpers and the power-of-two helpers, and no method here
     ''' resets them. After any call they still hold the last error set by an earlier call.
     ''' </summary>
-    Friend BlnError As TypeOfMathError = TypeOfMathError.ENone
+    Friend MathError As TypeOfMathError = TypeOfMathError.ENone
     Friend PointResult As PointDescriptor = PointDescriptor.pNormal
 
 #End Region 'Campos Privados de la Clase
@@ -1453,7 +1453,7 @@ Public Class BVMathFunctions
             ' The origin has no angle. This returns 0 and sets EUndeterminate and
             ' pAngleRZeroIZero.
             CalcAngle = 0
-            BlnError = TypeOfMathError.EUndeterminate
+            MathError = TypeOfMathError.EUndeterminate
             PointResult = PointDescriptor.pAngleRZeroIZero
             Exit Function
         End If
@@ -1637,7 +1637,7 @@ Public Class BVMathFunctions
             Log10 = CSng(Math.Log(Valor) / 2.302585092994046)
         Else
             Log10 = -intOverflow
-            BlnError = TypeOfMathError.ECantBeNegative
+            MathError = TypeOfMathError.ECantBeNegative
         End If
     End Function
 
@@ -1655,7 +1655,7 @@ Public Class BVMathFunctions
             Log2 = CSng(Math.Log(Value) * 1.4426950408889634)
         Else
             Log2 = -intOverflow
-            BlnError = TypeOfMathError.ECantBeNegative
+            MathError = TypeOfMathError.ECantBeNegative
         End If
     End Function
 
@@ -1674,7 +1674,7 @@ Public Class BVMathFunctions
             DeciBell = CSng(Int(2000 * Math.Log10(Value)) / 100)
         Else
             DeciBell = -intOverflow
-            BlnError = TypeOfMathError.ECantBeNegative
+            MathError = TypeOfMathError.ECantBeNegative
         End If
     End Function
 
@@ -1930,11 +1930,11 @@ Public Class BVMathFunctions
                     Return CLng(Math.Pow(2, (lngAux + 1)))
                 End If
                 GetNextPowerOfTwo = Long.MinValue
-                BlnError = TypeOfMathError.EOverFlow
+                MathError = TypeOfMathError.EOverFlow
             Else
                 ' For Value ≤ 0 the result stays 0 and ECantBeNegative is set. Any exception
                 ' returns −1.
-                BlnError = TypeOfMathError.ECantBeNegative
+                MathError = TypeOfMathError.ECantBeNegative
             End If
         Catch ex As Exception
             'El mensaje de excepcion se pierde, ¿hay que usarlo en algo?
@@ -1965,7 +1965,7 @@ Public Class BVMathFunctions
                         End If
 
                         GetPreviousPowerOfTwo = Long.MinValue
-                        BlnError = TypeOfMathError.EOverFlow
+                        MathError = TypeOfMathError.EOverFlow
                     Else
                         Return 2
                     End If
@@ -1973,10 +1973,10 @@ Public Class BVMathFunctions
                     ' Values in (0, 1] return 2 and set ECantBeNegative. Values ≤ 0 return 0 and
                     ' set EThisIsLowerValue.
                     GetPreviousPowerOfTwo = 2
-                    BlnError = TypeOfMathError.ECantBeNegative
+                    MathError = TypeOfMathError.ECantBeNegative
                 End If
             Else
-                BlnError = TypeOfMathError.EThisIsLowerValue
+                MathError = TypeOfMathError.EThisIsLowerValue
             End If
         Catch ex As Exception
             Return -1

@@ -1,10 +1,10 @@
 Public Class BVMathFunctions    'Math Error
     ''' <summary>
-    ''' BlnError and PointResult are per-instance state written by CalcAngle, Log10, Log2 and
+    ''' MathError and PointResult are per-instance state written by CalcAngle, Log10, Log2 and
     ''' DeciBell. No method here sets them back, so clear them before any call whose outcome is to
     ''' be read.
     ''' </summary>
-    Public BlnError As TypeOfMathError = TypeOfMathError.ENone
+    Public MathError As TypeOfMathError = TypeOfMathError.ENone
     Public PointResult As PointDescriptor = PointDescriptor.pNormal   'Para Definir casos indefinidos
 
     Public Const PiSobre2 As Double = Math.PI / 2
@@ -907,7 +907,7 @@ Public Class BVMathFunctions    'Math Error
     End Function
     ''' <summary>
     ''' Bln360 True gives angles in [0, 2π), False gives (-π, π]. Example: -1 - 1j gives 5π/4 or
-    ''' -3π/4. For 0 + 0j it returns 0 and sets BlnError and PointResult.
+    ''' -3π/4. For 0 + 0j it returns 0 and sets MathError and PointResult.
     ''' </summary>
     Public Function CalcAngle(ByVal Real As Single, ByVal Imag As Single, ByVal Bln360 As Boolean) As Single
         'Angulo=ComplexAcr Tan(Img/Re)' | Pi/2 si the Real=0 |0
@@ -919,7 +919,7 @@ Public Class BVMathFunctions    'Math Error
                 Arc = BVMathFunctions.PiSobre2
             Else
                 CalcAngle = 0
-                BlnError = TypeOfMathError.EUndeterminate
+                MathError = TypeOfMathError.EUndeterminate
                 PointResult = PointDescriptor.pAngleRZeroIZero
                 Exit Function
             End If
@@ -1034,7 +1034,7 @@ Public Class BVMathFunctions    'Math Error
             Log10 = Math.Log(Valor) / cteLn10
         Else
             Log10 = -BVMathFunctions.intOverflow
-            BlnError = TypeOfMathError.ECantBeNegative
+            MathError = TypeOfMathError.ECantBeNegative
         End If
     End Function
     Public Function Log2(ByVal Value As Single) As Single
@@ -1042,7 +1042,7 @@ Public Class BVMathFunctions    'Math Error
             Log2 = Math.Log(Value) * cteInvLn2
         Else
             Log2 = -BVMathFunctions.intOverflow
-            BlnError = TypeOfMathError.ECantBeNegative
+            MathError = TypeOfMathError.ECantBeNegative
         End If
     End Function
    ''' <summary>
@@ -1053,7 +1053,7 @@ Public Class BVMathFunctions    'Math Error
             DeciBell = 20 * Math.Log10(Value)
         Else
             DeciBell = -BVMathFunctions.intOverflow
-            BlnError = TypeOfMathError.ECantBeNegative
+            MathError = TypeOfMathError.ECantBeNegative
         End If
     End Function
     ''' <summary>
