@@ -144,10 +144,10 @@ Public Class BVMathFunctions
         ' C(n, m) = exp(ln n! − ln m! − ln (n − m)!), then adding 0.5 and Int round to the nearest
         ' whole number. For n = 5 and m = 2 the exponent is ln 120 − ln 2 − ln 6 = ln 10. If m >
         ' n, vbFactLn gets a negative argument and shows its message.
-        Dim intOut As Single
-        intOut = CSng(0.5 + Math.Exp(vbFactLn(n) - vbFactLn(m) - vbFactLn(n - m)))
-        intOut = Int(intOut)
-        Return intOut
+        Dim sglOut As Single
+        sglOut = CSng(0.5 + Math.Exp(vbFactLn(n) - vbFactLn(m) - vbFactLn(n - m)))
+        sglOut = Int(sglOut)
+        Return sglOut
     End Function
 
     ''' <summary>
@@ -205,7 +205,7 @@ Public Class BVMathFunctions
         Const cteSup As Integer = 100
         ' Cache of ln(n!) for n from 2 to 100, kept in a Static array per instance. An entry of 0
         ' means not yet computed, which works because ln(n!) > 0 for every n ≥ 2.
-        Static lngLvFact(cteSup + 1) As Double
+        Static LnFactCache(cteSup + 1) As Double
 
         If n < 0 Then
             ' A negative n shows a modal message and the function returns 0.
@@ -213,12 +213,12 @@ Public Class BVMathFunctions
         ElseIf n <= 1 Then
             vbFactLn = 0
         ElseIf n <= cteSup Then
-            If lngLvFact(n) <> 0 Then
-                vbFactLn = lngLvFact(n)
+            If LnFactCache(n) <> 0 Then
+                vbFactLn = LnFactCache(n)
             Else
                 'Este valor de ser calculado la primera vez que se use
-                lngLvFact(n) = GammaLn(n + 1)
-                vbFactLn = lngLvFact(n)
+                LnFactCache(n) = GammaLn(n + 1)
+                vbFactLn = LnFactCache(n)
             End If
         Else
             ' Above 100 the value is recomputed on every call.
@@ -1575,10 +1575,10 @@ Public Class BVMathFunctions
     Public Function ShrinkAngleDegree(ByRef DegreeAngle As Single, ByVal BlnBetween360 As Boolean) As Single
         ' Only magnitudes above 360 are reduced, so 360 stays 360 and 720 becomes 0.
         If Math.Abs(DegreeAngle) > 360 Then
-            Dim lngInt As Integer
+            Dim intTurns As Integer
             'Reducir el total de las revoluciones
-            lngInt = CInt(Fix(DegreeAngle / 360))
-            ShrinkAngleDegree = DegreeAngle - lngInt * 360
+            intTurns = CInt(Fix(DegreeAngle / 360))
+            ShrinkAngleDegree = DegreeAngle - intTurns * 360
         Else : ShrinkAngleDegree = DegreeAngle
         End If
         If Not BlnBetween360 Then
@@ -1604,10 +1604,10 @@ Public Class BVMathFunctions
     Public Function ShrinkAngle(ByRef Angle As Single, ByVal BlnBetween360 As Boolean) As Single
         ' Only magnitudes above 2π are reduced, with the sign kept. 7 rad becomes about 0.717.
         If Math.Abs(Angle) > Pi2 Then
-            Dim lngInt As Integer
+            Dim intTurns As Integer
             'reducir el total de las revoluciones
-            lngInt = CInt(Fix(Angle / Pi2))
-            ShrinkAngle = CSng(Angle - lngInt * Pi2)
+            intTurns = CInt(Fix(Angle / Pi2))
+            ShrinkAngle = CSng(Angle - intTurns * Pi2)
         Else : ShrinkAngle = Angle
         End If
         If Not BlnBetween360 Then
@@ -1875,13 +1875,13 @@ Public Class BVMathFunctions
     ''' </remarks>
     Public Function NumberOfBitsNeeded(ByVal PowerOfTwo As Long) As Byte
         ' This function will assume PowerOfTwo will have only one Bit activated
-        Dim lngI As Byte
-        For lngI = 0 To 16
+        Dim BitIndex As Byte
+        For BitIndex = 0 To 16
             ' Returns the lowest set bit among bits 0 through 16, so the result is only right for
             ' powers of two up to 65536. 32768 gives 15, 12 gives 2, and a value with none of
             ' those bits set gives 0.
-            If (PowerOfTwo And CLng(Math.Pow(2, lngI))) <> 0 Then
-                NumberOfBitsNeeded = lngI
+            If (PowerOfTwo And CLng(Math.Pow(2, BitIndex))) <> 0 Then
+                NumberOfBitsNeeded = BitIndex
                 Exit For
             End If
         Next
